@@ -126,18 +126,18 @@ Public Class DrawInfoPoint
             _transparency = Value
             ' Stored colours are rewritten here, and Draw passes them through TransparentColor
             ' again with the same value.
-            _outline.Color = TransparentColor(_outline.Color, _transparency)
+            _outline.Color = GraphicsFns.TransparentColor(_outline.Color, _transparency)
             ' The fill is Nothing when there is no fill, so it is skipped.
-            If Not _fill Is Nothing Then _fill.Color = TransparentColor(_fill.Color, _transparency)
-            _colorHL = TransparentColor(_colorHL, _transparency)
+            If Not _fill Is Nothing Then _fill.Color = GraphicsFns.TransparentColor(_fill.Color, _transparency)
+            _colorHL = GraphicsFns.TransparentColor(_colorHL, _transparency)
         End Set
     End Property
     Public Sub Draw(ByVal G As Graphics, ByVal x As Single, ByVal y As Single, ByVal Highlight As Boolean)
-        Dim clr As Color = TransparentColor(_outline.Color, Transparency)
+        Dim clr As Color = GraphicsFns.TransparentColor(_outline.Color, Transparency)
         Dim clrF As Color
         ' clrF keeps its default when there is no fill; it is only read when a brush exists.
-        If Not _fill Is Nothing Then clrF = TransparentColor(_fill.Color, Transparency)
-        Dim clrHL As Color = TransparentColor(_colorHL, Transparency)
+        If Not _fill Is Nothing Then clrF = GraphicsFns.TransparentColor(_fill.Color, Transparency)
+        Dim clrHL As Color = GraphicsFns.TransparentColor(_colorHL, Transparency)
         If _icon Is Nothing Then
             ' Highlighting paints both outline and fill in the highlight colour, keeping the
             ' outline width.

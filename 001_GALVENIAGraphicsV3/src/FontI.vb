@@ -37,7 +37,7 @@ Public Class FontI
     ''' <summary>
     ''' Not cached: each read creates a new GDI+ font that the caller owns.
     ''' </summary>
-    Public ReadOnly Property Font() As Drawing.Font
+    Public ReadOnly Property Font() As System.Drawing.Font
         Get
             Dim F As New System.Drawing.Font(Me.pName, Me.pSize, Me.pStyle)
             Return F

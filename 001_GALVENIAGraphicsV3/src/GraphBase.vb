@@ -225,7 +225,7 @@ Public Class GraphBase
         ''' <param name="G">Graphic context to draw on</param>
         ''' <param name="MaxWidth">Maximum allowed width to draw string</param>
         ''' <remarks>Could shrink a lot of string rendering code if moved</remarks>
-        Function FontToFit(ByVal T As Template, ByVal G As Drawing.Graphics, ByVal MaxWidth As Single) As FontI
+        Function FontToFit(ByVal T As Template, ByVal G As System.Drawing.Graphics, ByVal MaxWidth As Single) As FontI
 
             ' Shrinks one point at a time and stops at 2 points. The returned size can therefore
             ' still be too wide. Name and style are kept.
@@ -250,7 +250,7 @@ Public Class GraphBase
         ''' <param name="G">Graphics context to draw on</param>
         ''' <param name="FSize">Font size to use to calculate width</param>
         ''' <returns>Length in pixel of the longest string</returns>
-        Private Function LongestText(ByVal T As Template, ByVal G As Drawing.Graphics, ByVal FSize As Single) As Single
+        Private Function LongestText(ByVal T As Template, ByVal G As System.Drawing.Graphics, ByVal FSize As Single) As Single
 
             'Used for string implimentation
             Dim MaxWidth As Single = 0

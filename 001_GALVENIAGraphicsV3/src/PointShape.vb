@@ -131,6 +131,6 @@ Public Class PointShape
         ' The shape size is half the box width. A 20-pixel box gets a shape of size 10 centred at
         ' (10, 10).
         Draw(e.Graphics, P.Width / 2, P.Height / 2, P.Width / 2, New Pen(Color.Black), Nothing)
-        Ima = GetImage(e.Graphics, P.Width, P.Height)
+        Ima = ImageFns.GetImage(e.Graphics, P.Width, P.Height)
     End Sub
 End Class

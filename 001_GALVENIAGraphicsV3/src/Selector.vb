@@ -55,10 +55,10 @@ Public Class Selector
 					MinLayer = TempLayer
 				End If
 			Next TempLayer
-			If Not MinLayer = -1 And Not MinObj = -1 Then S = pDwg.Layer(MinLayer).Item(MinObj)
+			If Not MinLayer = -1 And Not MinObj = -1 Then S = pDwg.Layer(MinLayer).DrwObject(MinObj)
 		Else
 			MinDist = MinInLayer(X, Y, pLayer, MinObj)
-			If MinObj <> -1 Then S = pLayer.Item(MinObj)
+			If MinObj <> -1 Then S = pLayer.DrwObject(MinObj)
 		End If
 		' S stays Nothing when no selectable object exists, and then no event is raised.
 		If Not S Is Nothing Then
@@ -79,7 +79,7 @@ Public Class Selector
 		Dim DM As New DrawModeClass(DrawModeType.Normal)
 		Dim i As Integer
 		For i = 0 To L.Count - 1
-			dObj = L.Item(i)
+			dObj = L.DrwObject(i)
 			If TypeOf dObj Is DrawableObjectSelectable Then
 				' All selectable objects share this single DrawModeClass instance.
 				dObj.DrawMode = DM

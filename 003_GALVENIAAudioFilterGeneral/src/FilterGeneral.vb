@@ -163,13 +163,13 @@ Public Class IIRFilterFromTL
         NData = 0
         LastIndex = 0
         For i = 0 To NBand - 1
-            If TLLevels(i).Status = SpecStatus.Good Then
+            If TLLevels(i).Status = SpecStatus.Status_OK Then
                 NData += 1
                 LastIndex = i
             End If
         Next i
 
-        ' Returns Nothing when fewer than two bands are Good; both constructors turn that into an
+        ' Returns Nothing when fewer than two bands are Status_OK; both constructors turn that into an
         ' exception.
         If NData < 2 Then Return Nothing
 
@@ -180,7 +180,7 @@ Public Class IIRFilterFromTL
 
         'Add in the values already set
         For j = 0 To LastIndex
-            If TLLevels(j).Status = SpecStatus.Good Then
+            If TLLevels(j).Status = SpecStatus.Status_OK Then
                 ExtTL.SetLevel(TLLevels(j).Level, Frequecies(j))
             End If
         Next j
@@ -191,8 +191,8 @@ Public Class IIRFilterFromTL
 
             'Beyond the last set data point
             NewTL = TLLevels(LastIndex).Level + 20 * Log10(ExtFreq(j) / Frequecies(LastIndex))
-            ' Continues from the last Good band at 20 dB per decade. For example, 40 dB at 1000 Hz
-            ' gives 40 + 20*Log10(4) ≈ 52 dB at 4000 Hz. Bands up to LastIndex that are not Good
+            ' Continues from the last Status_OK band at 20 dB per decade. For example, 40 dB at 1000 Hz
+            ' gives 40 + 20*Log10(4) ≈ 52 dB at 4000 Hz. Bands up to LastIndex that are not Status_OK
             ' are not set here.
             ExtTL.SetLevel(NewTL, ExtFreq(j))
 
@@ -226,12 +226,12 @@ Public Class IIRFilterFromTL
 
         'Determine the TL of the filter at the required TL frequencies
         Diff = 0
-        ' Only Good bands add to Diff, but the sum (with the DC term) is divided by the total
+        ' Only Status_OK bands add to Diff, but the sum (with the DC term) is divided by the total
         ' number of bands, so its scale depends on how many bands the extended spectrum has.
         Freq = _tlRequired.Frequencies
         TLSpec = _tlRequired.Levels
         For i = 0 To Freq.Length - 1
-            If TLSpec(i).Status = SpecStatus.Good Then
+            If TLSpec(i).Status = SpecStatus.Status_OK Then
                 LevelReq = TLInBand(Num, Den, Freq(i), _tlRequired.Bandwidth)
                 Diff += (TLSpec(i).Level - LevelReq) ^ 2
             End If
@@ -283,7 +283,7 @@ Public Class IIRFilterFromTL
             CosP = 1
             SinP = 0
             Select Case BW
-                Case SpecBandwidth.PerThird
+                Case SpecBandwidth.ThirdOct
                     ' Ten frequencies are spread geometrically across the band. Third octaves span
                     ' CentreF*2^(-1/6) to CentreF*2^(1/6), and octaves span CentreF*2^(-1/2) to
                     ' CentreF*2^(1/2). For 1000 Hz that is about 891 to 1122 Hz and 707 to 1414
@@ -529,7 +529,7 @@ Public Class OneZFilterForReverb
         RTRLevels = ExtTL.Levels
         RTFreq = ExtTL.Frequencies
         For i = 0 To RTRLevels.Length - 1
-            If RTRLevels(i).Status = SpecStatus.Good Then
+            If RTRLevels(i).Status = SpecStatus.Status_OK Then
                 ' Per-pass loss of the delay line in dB. The loop must lose 60 dB in RT seconds,
                 ' and each pass lasts DelaySamples / SampleRate seconds. For example, 4410 samples
                 ' at 44100 Hz with RT 2 s gives 60 * 0.1 / 2 = 3 dB.
@@ -672,7 +672,7 @@ Public Class OneZFilterForReverb
         NData = 0
         LastIndex = 0
         For i = 0 To NBand - 1
-            If RTLevels(i).Status = SpecStatus.Good Then
+            If RTLevels(i).Status = SpecStatus.Status_OK Then
                 NData += 1
                 LastIndex = i
             End If
@@ -687,7 +687,7 @@ Public Class OneZFilterForReverb
 
         'Add in the values already set
         For j = 0 To LastIndex
-            If RTLevels(j).Status = SpecStatus.Good Then
+            If RTLevels(j).Status = SpecStatus.Status_OK Then
                 ExtRT.SetLevel(RTLevels(j).Level, Frequecies(j))
             End If
         Next j
@@ -736,11 +736,11 @@ Public Class OneZFilterForReverb
 
         'Determine the TL of the filter at the required TL frequencies
         Diff = 0
-        ' Only Good bands add to Diff, and the divisor is the total band count minus one.
+        ' Only Status_OK bands add to Diff, and the divisor is the total band count minus one.
         Freq = _tlRequired.Frequencies
         TLSpec = _tlRequired.Levels
         For i = 0 To Freq.Length - 1
-            If TLSpec(i).Status = SpecStatus.Good Then
+            If TLSpec(i).Status = SpecStatus.Status_OK Then
                 LevelReq = TLAtF(Params, Freq(i))
                 'NB NB if remove square can get solver to go to very negaive TL - since this is an improvement
                 'NB NB if level is negative nth power is not a real number

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports WindaleTransform
+Imports Windale.Transform
 
 ''' <summary>
 ''' Fits a filter with one or two conjugate zero pairs over as many conjugate pole pairs. The target
@@ -28,7 +28,7 @@ Public Class PZFilterForReverb
 
         ' Extend the values to make sure everything is well defined
         Dim ext As CPBSpectrum = Extend(RTVals, SampleRate)
-        ' Extend returns Nothing when fewer than two bands have Status NONE.
+        ' Extend returns Nothing when fewer than two bands have Status Status_OK.
         If ext Is Nothing Then
             Throw New Exception("Require at least two TL values to be set")
         Else
@@ -45,7 +45,7 @@ Public Class PZFilterForReverb
         Dim tls() As SpecValue = ext.Levels
         Dim f() As Single = ext.Frequencies
         For i = 0 To tls.Length - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 ' Loss in dB per pass through the delay, spreading 60 dB of decay over the RT.
                 ' E.g. 4410 delay samples at 44100 Hz with an RT of 2 s gives 60*4410/(44100*2) =
                 ' 3 dB. An RT of zero gives an infinite level.
@@ -162,7 +162,7 @@ Public Class PZFilterForReverb
 
     End Sub
     ''' <summary>
-    ''' Builds a spectrum from the first input band up to Nyquist. Bands with Status NONE are copied
+    ''' Builds a spectrum from the first input band up to Nyquist. Bands with Status Status_OK are copied
     ''' up to the highest such band. Each band above that gets 0.8 times the level of the band
     ''' below, e.g. 2, 1.6, 1.28.
     ''' </summary>
@@ -180,10 +180,10 @@ Public Class PZFilterForReverb
         ' Check enough valid data, and trim invalid data
         nValid = 0
         For i = 0 To nInputBands - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 nValid += 1
                 ' This is overwritten on every match, so after the loop it holds the index of the
-                ' highest band with Status NONE.
+                ' highest band with Status Status_OK.
                 nFirstValid = i
             End If
         Next
@@ -196,7 +196,7 @@ Public Class PZFilterForReverb
         f = outputSpectrum.Frequencies
 
         For i = 0 To nFirstValid
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
@@ -217,7 +217,7 @@ Public Class PZFilterForReverb
     ''' <summary>
     ''' Cost for the simplex. It returns 99999 for parameters out of range or a loss that is not
     ''' positive at a checked frequency. Otherwise it returns the squared dB error over bands with
-    ''' Status NONE.
+    ''' Status Status_OK.
     ''' </summary>
     Public Function TLDifference(ByVal Params() As Double) As Double
 
@@ -244,7 +244,7 @@ Public Class PZFilterForReverb
         ' bands. E.g. errors of 1 and 2 dB on two set bands out of four give (1 + 4) / 3, about
         ' 1.67.
         For i = 0 To f.Length - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 valAtF = TLAtF(Params, f(i))
                 diff += (tls(i).Level - valAtF) * (tls(i).Level - valAtF)
             End If
@@ -294,7 +294,7 @@ Public Class PZFilterForReverb
         Dim res As Double = 0.0#
         For i = 0 To nBands
             Select Case BW
-                Case SpecBandwidth.THIRD
+                Case SpecBandwidth.ThirdOct
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (6 * nBands))
                 Case SpecBandwidth.OCTAVE
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (2 * nBands))
@@ -329,7 +329,7 @@ Public Class PZFilterForReverb
         Dim res As Double = 0.0#
         For i = 0 To nBands
             Select Case BW
-                Case SpecBandwidth.THIRD
+                Case SpecBandwidth.ThirdOct
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (6 * nBands))
                 Case SpecBandwidth.OCTAVE
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (2 * nBands))

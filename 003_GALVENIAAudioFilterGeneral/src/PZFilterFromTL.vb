@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports WindaleTransform
+Imports Windale.Transform
 
 ''' <summary>
 ''' Fits one or two conjugate pole pairs over as many conjugate zero pairs to a transmission-loss
@@ -32,7 +32,7 @@ Public Class PZFilterFromTL
         ' Could just optimise without extending the values
         ' However, defining everything is probably more accurate
         Me._tlRequired = Extend(TLVals, SampleRate)
-        ' Extend returns Nothing when fewer than two bands have Status NONE.
+        ' Extend returns Nothing when fewer than two bands have Status Status_OK.
         If Me._tlRequired Is Nothing Then
             Throw New Exception("Require at least two TL values to be set")
         End If
@@ -149,9 +149,9 @@ Public Class PZFilterFromTL
     End Sub
 
     ''' <summary>
-    ''' Above the highest band with Status NONE, the level rises 30 dB per decade from that band.
+    ''' Above the highest band with Status Status_OK, the level rises 30 dB per decade from that band.
     ''' E.g. 20 dB at 1 kHz gives about 29 dB at 2 kHz and 50 dB at 10 kHz. Returns Nothing if fewer
-    ''' than two bands have Status NONE.
+    ''' than two bands have Status Status_OK.
     ''' </summary>
     Private Function Extend(ByVal TLVals As CPBSpectrum, ByVal SampleRate As Double) As CPBSpectrum
         Dim nInputBands As Integer = TLVals.NBands
@@ -167,7 +167,7 @@ Public Class PZFilterFromTL
         ' Check enough valid data, and trim invalid data
         nValid = 0
         For i = 0 To nInputBands - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 nValid += 1
                 nFirstValid = i
             End If
@@ -181,7 +181,7 @@ Public Class PZFilterFromTL
         f = outputSpectrum.Frequencies
 
         For i = 0 To nFirstValid
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
@@ -198,7 +198,7 @@ Public Class PZFilterFromTL
     End Function
 
     ''' <summary>
-    ''' Squared dB error over bands with Status NONE, divided by one less than the total band count.
+    ''' Squared dB error over bands with Status Status_OK, divided by one less than the total band count.
     ''' No range penalty is needed because ParamsConvert bounds every radius and angle.
     ''' </summary>
     Public Function TLDifference(ByVal Params() As Double) As Double
@@ -213,7 +213,7 @@ Public Class PZFilterFromTL
 
         RParams = ParamsConvert(Params)
         For s = 0 To fTLAtF.Length - 1
-            If tls(s).Status = SpecStatus.NONE Then
+            If tls(s).Status = SpecStatus.Status_OK Then
                 diffTL = TLAtF(RParams, Params(0), fTLAtF(s))
                 diff += (tls(s).Level - diffTL) * (tls(s).Level - diffTL)
             End If

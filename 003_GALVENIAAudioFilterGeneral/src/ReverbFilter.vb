@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports WindaleTransform
+Imports Windale.Transform
 
 ''' <summary>
 ''' Fits an FIR filter to the loss per delay pass implied by reverberation times. The filter is one
@@ -64,7 +64,7 @@ Public Class ReverbFilter
         Dim tls() As SpecValue = ext.Levels
         Dim f() As Single = ext.Frequencies
         For i = 0 To tls.Length - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 ' Loss in dB per delay pass. E.g. 2205 samples at 44100 Hz with an RT of 1.5 s
                 ' gives 60*2205/(44100*1.5) = 2 dB.
                 lv = CSng(60.0# * DelaySamples / (SampleRate * tls(i).Level))
@@ -175,7 +175,7 @@ Public Class ReverbFilter
         ' Check enough valid data, and trim invalid data
         nValid = 0
         For i = 0 To nInputBands - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 nValid += 1
                 nFirstValid = i
             End If
@@ -190,7 +190,7 @@ Public Class ReverbFilter
 
 
         For i = 0 To nFirstValid
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
@@ -269,7 +269,7 @@ Public Class ReverbFilter
         Dim tls() As SpecValue = _tlRequired.Levels
         Dim i As Int32
         For i = 0 To f.Length - 1
-            If tls(i).Status = SpecStatus.NONE Then
+            If tls(i).Status = SpecStatus.Status_OK Then
                 valAtF = TLAtF(Params, f(i))
                 diff += (tls(i).Level - valAtF) * (tls(i).Level - valAtF)
             End If
