@@ -17,6 +17,24 @@ Public Class SpectrumTests
         ' A sine of amplitude 1 has a mean square of 0.5, -3 dB.
         Assert.InRange(spec(1000).Level, -5.0F, -1.0F)
     End Sub
+
+    <Fact>
+    Public Sub OctaveRwOfTheReferenceCurveEqualsItsThirdOctaveTwin()
+        Dim ref As Single() = {33, 36, 39, 42, 45, 48, 51, 52, 53, 54, 55, 56, 56, 56, 56, 56}
+        Dim third As New CPBSpectrum(SpecBandwidth.ThirdOct, 100, 3150)
+        third.SetLevels(ref, 100)
+        Dim octave As New CPBSpectrum(SpecBandwidth.Octave, 125, 2000)
+        octave.SetLevels(New Single() {36, 45, 52, 55, 56}, 125)
+        Assert.Equal(54.0F, third.Rw.Level)
+        Assert.Equal(third.Rw.Level, octave.Rw.Level)
+    End Sub
+
+    <Fact>
+    Public Sub AWeightedLevelOfA400HzBandFollowsIEC61672()
+        Dim spec As New CPBSpectrum(SpecBandwidth.ThirdOct, 100, 5000)
+        spec.SetLevel(80, 400)
+        Assert.Equal(75.2, spec.Awt.Level, 1)
+    End Sub
 End Class
 
 Public Class FilterTests
@@ -39,6 +57,35 @@ Public Class FilterTests
         Dim filt As New PZFilterFromTL(tl, 44100, 2)
         Assert.InRange(LossAt(filt, 1000), tl(1000).Level - 3, tl(1000).Level + 3)
     End Sub
+
+    <Fact>
+    Public Sub IIRFilterFromTLArraysAttenuatesByTheLossAtABand()
+        Dim freqs As Single() = {125, 250, 500, 1000, 2000, 4000}
+        Dim tl As Single() = {20, 25, 30, 35, 40, 45}
+        Dim filt As New IIRFilterFromTL(freqs, tl, 44100, 6)
+        Assert.InRange(LossAt(filt, 1000), 35 - 4, 35 + 4)
+    End Sub
+
+    <Fact>
+    Public Sub AFilterIsZeroAt1kHzAndMinus19At100Hz()
+        Assert.InRange(LossAt(New A_Filter, 1000), -0.2, 0.2)
+        Assert.InRange(LossAt(New A_Filter, 100), 18.6, 19.6)
+    End Sub
+
+    <Fact>
+    Public Sub LowPassFilterPassesLowTonesAndCutsHighOnes()
+        Dim filt As New LP_Or_HP_Filter(True, 3 * 44100 / 8, 44100, 0, 4)
+        Assert.InRange(LossAt(filt, 1000), -0.2, 0.2)
+        Assert.True(LossAt(filt, 21000) > 20)
+    End Sub
+
+    <Fact>
+    Public Sub ReverbFilterIsBuiltFromAnRTSpectrumThatStopsBelowNyquist()
+        Dim rt As New CPBSpectrum(SpecBandwidth.Octave, 125, 4000)
+        rt.SetLevels(New Single() {1.2, 1, 0.9, 0.8, 0.7, 0.6}, 125)
+        Dim filt As New OneZFilterForReverb(rt, 4410, 44100, 1)
+        Assert.True(LossAt(filt, 1000) > 0)
+    End Sub
 End Class
 
 Public Class GraphicsTests
@@ -60,6 +107,22 @@ Public Class GraphicsTests
             Next
             ' The left axis runs down the left margin.
             Assert.True(dark > 50, "left axis not drawn: " & dark)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawPointsDrawsTheLastAndASinglePoint()
+        Dim t As New Template(0, 0, 0, 0)
+        t.SetScaleX(0, 100)
+        t.SetScaleY(0, 100)
+        t.SizeTemplate(100, 100)
+        Dim info As New DrawInfoPoint With {.Shape = New PointShape("Square"), .Size = 6, .FillColor = Color.Red, .OutlineColor = Color.Red}
+        Using bmp As New Bitmap(100, 100), g As Graphics = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            GraphicsFns.DrawPoints(t, g, info, {20, 80}, {50, 50}, New DrawModeClass(DrawModeType.Normal))
+            GraphicsFns.DrawPointsSpaced(t, g, info, 50, 50, {20}, New DrawModeClass(DrawModeType.Normal))
+            Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(80, 50).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(50, 80).ToArgb())
         End Using
     End Sub
 End Class

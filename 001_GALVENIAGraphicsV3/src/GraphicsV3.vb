@@ -128,12 +128,12 @@ Public Class GraphicsFns
         Dim n As Integer
         Dim i1 As Integer = y.GetUpperBound(0)
 
-        If i1 = 0 Then Exit Sub
+        If i1 < 0 Then Exit Sub
 
-        ' n runs 0..i1-1, so x steps from xLo to xHi in i1-1 equal gaps. Example: i1 = 4 over
-        ' 0..10 gives 0, 3.33, 6.67, 10.
-        For n = 0 To (i1 - 1)
-            DrawPoint(T, G, I, xLo + (xHi - xLo) * n / (i1 - 1), y(n), DrawMode)
+        ' n runs 0..i1, so x steps from xLo to xHi in i1 equal gaps. Example: i1 = 3 over
+        ' 0..10 gives 0, 3.33, 6.67, 10. A single point sits at xLo.
+        For n = 0 To i1
+            DrawPoint(T, G, I, xLo + (xHi - xLo) * n / Math.Max(i1, 1), y(n), DrawMode)
         Next
 
     End Sub
@@ -145,14 +145,14 @@ Public Class GraphicsFns
         Dim n As Integer
         Dim i1 As Integer = y.GetUpperBound(0)
 
-        ' An upper bound of 0 returns Nothing, which Outer and Inner treat as "no extent".
-        If i1 = 0 Then Exit Function
+        ' An empty array returns Nothing, which Outer and Inner treat as "no extent".
+        If i1 < 0 Then Exit Function
 
         B.XLeft = xLo
         B.XRight = xHi
         B.YLow = y(0)
         B.YHigh = y(0)
-        For n = 1 To (i1 - 1)
+        For n = 1 To i1
             If y(n) < B.YLow Then B.YLow = y(n)
             If y(n) > B.YHigh Then B.YHigh = y(n)
         Next
@@ -169,9 +169,9 @@ Public Class GraphicsFns
         ' why both? because for bars, x may be shorter than y
         If x.GetUpperBound(0) < y.GetUpperBound(0) Then i1 = x.GetUpperBound(0)
 
-        If i1 = 0 Then Exit Sub
+        If i1 < 0 Then Exit Sub
 
-        For n = 0 To (i1 - 1)
+        For n = 0 To i1
             DrawPoint(T, G, I, x(n), y(n), DrawMode)
         Next
 
@@ -187,13 +187,13 @@ Public Class GraphicsFns
         ' why both? because for bars, x may be shorter than y
         If x.GetUpperBound(0) < y.GetUpperBound(0) Then i1 = x.GetUpperBound(0)
 
-        If i1 = 0 Then Exit Function
+        If i1 < 0 Then Exit Function
 
         B.XLeft = x(0)
         B.XRight = x(0)
         B.YLow = y(0)
         B.YHigh = y(0)
-        For n = 1 To (i1 - 1)
+        For n = 1 To i1
             If x(n) < B.XLeft Then B.XLeft = x(n)
             If x(n) > B.XRight Then B.XRight = x(n)
             If y(n) < B.YLow Then B.YLow = y(n)

@@ -77,6 +77,9 @@ Public Class IIRFilterFromTL
         Next i
         Solver = New DownhillSimplexSolver(2 * _order - 1, AddressOf FilterMagDifference, NumCoeffs, DenCoeffs, Length0)
 
+        _sampleRate = SampleRate
+        TakeCoefficients(Solver.MinPoint)
+
     End Sub
 
     'Designs the filter from the TL spectrum variable
@@ -117,9 +120,17 @@ Public Class IIRFilterFromTL
 
         Solver = New DownhillSimplexSolver(2 * _order - 1, AddressOf TLDifference, Num, Den, LengthConstraint)
 
-        'The minimising point is stored in 2n-1 vector - an there is only 2n-2 coefficients so one is fixed at 1
+        TakeCoefficients(Solver.MinPoint)
+
+        IIROnly_PGain = PowerGain()
+
+    End Sub
+
+    'The minimising point is stored in 2n-1 vector - an there is only 2n-2 coefficients so one is fixed at 1
+    Private Sub TakeCoefficients(ByVal MinCoeffs() As Double)
+        Dim Num() As Double, Den() As Double, i As Integer
+        Dim Coeffs As FilterCoefficients
         'Get the numerator and denominator now from theminpoint
-        MinCoeffs = Solver.MinPoint
         ' Num takes MinPoint(0 .. order-1). Den(1 .. order-1) take MinPoint(order .. 2*order-2),
         ' the same slots TLDifference reads as feedback terms.
         ReDim Num(_order - 1), Den(_order - 1)
@@ -136,8 +147,6 @@ Public Class IIRFilterFromTL
         Coeffs.Num = Num
         Coeffs.Den = Den
         Me.Coefficients = Coeffs
-
-        IIROnly_PGain = PowerGain()
 
     End Sub
 
@@ -468,13 +477,12 @@ Public Class IIRFilterFromTL
             'The current mag if we want the log mag is given by
             CurrentLogMag = 10 * Log10(Gain / _gainReq(i))
 
-            ' The function returns the plain sum over all 257 points rather than a mean, so its
-            ' scale differs from TLDifference.
             Diff = Diff + CurrentLogMag ^ 2
 
         Next i
 
-        Return (Diff)
+        'The mean squared difference, on the scale of the 9999 returned for an unstable filter
+        Return (Diff / _nCoeffs)
 
     End Function
 
@@ -692,10 +700,11 @@ Public Class OneZFilterForReverb
             End If
         Next j
 
+        NewRT = RTLevels(LastIndex).Level
         For j = (LastIndex + 1) To ExtFreq.Length - 1
 
-            'Beyond the last set data point
-            NewRT = RTLevels(j - 1).Level * 0.8
+            'Beyond the last set data point each band is 20% shorter than the one below
+            NewRT = NewRT * 0.8
             ExtRT.SetLevel(NewRT, ExtFreq(j))
 
         Next j

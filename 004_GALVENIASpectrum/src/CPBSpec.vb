@@ -332,7 +332,7 @@ End Enum
                     Exit Property
                 End If
                 val1(CInt((c - cmin) / BandStep())) = _levels(c).Level
-                ref((c - cmin) / BandStep()) = _data.RwRef(c - cmin)
+                ref((c - cmin) / BandStep()) = _data.RwRefVal(c).Level
             Next
 
             Dim RwOff As Single = 0
