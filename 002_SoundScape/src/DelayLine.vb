@@ -27,9 +27,9 @@ Public Class DelayLine
         Dim delayFilt As ReverbFilter3
         Dim t2, t1 As Double
 
-        t1 = Timer
+        t1 = DateAndTime.Timer
         delayFilt = New ReverbFilter3(RT, DelaySamples, Rate, NFilterZeros)
-        t2 = Timer - t1
+        t2 = DateAndTime.Timer - t1
 
         _filCoeff = delayFilt.Coefficients
         _filterParameters = delayFilt.FilterParameters
@@ -49,11 +49,11 @@ Public Class DelayLine
         Dim delayFilt As ReverbFilter
         Dim t2, t1 As Double
 
-        t1 = Timer
+        t1 = DateAndTime.Timer
         delayFilt = New ReverbFilter(RT, DelaySamples, Rate, _
                 NFilterZeros, _
                 InitialFilterParameters)
-        t2 = Timer - t1
+        t2 = DateAndTime.Timer - t1
 
         _filCoeff = delayFilt.Coefficients
         _filterParameters = delayFilt.FilterParameters

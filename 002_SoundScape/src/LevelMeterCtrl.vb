@@ -1,14 +1,15 @@
 ''' <summary>
-''' Bar meter drawn in picMeter. SetUp must run before SetValue, and Max must be greater than Min,
-''' because every pixel position is derived from the span Max - Min.
+''' Bar meter drawn in picMeter. Max must be greater than Min, because every pixel position is
+''' derived from the span Max - Min.
 ''' </summary>
 Public Class LevelMeterCtrl
-    Private _maxVal, _minVal, _olVal As Single
+    ' Until SetUp the meter spans -40 to +5 dB with overload above 0 dB, as the main meter does.
+    Private _maxVal As Single = 5, _minVal As Single = -40, _olVal As Single = 0
     Private _scale As Single
     Private _rect As Rectangle
-    Private _brush As SolidBrush
-    Private _penLine As Pen
-    Private _ticInterval, _ticLgth As Single
+    Private _brush As New SolidBrush(Color.Blue)
+    Private _penLine As New Pen(Color.Gray)
+    Private _ticInterval As Single = 10, _ticLgth As Single
     Private _graphics As Graphics
 
     Public Sub SetUp(ByVal Max As Single, ByVal Min As Single, ByVal Overload As Single)

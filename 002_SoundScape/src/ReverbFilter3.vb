@@ -80,7 +80,7 @@ Public Class ReverbFilter3
         Dim i As Integer
 
         For i = 0 To T60s.Length - 1
-            If T60s(i).Status = SpecStatus.InSpectrum Then
+            If T60s(i).Status = SpecStatus.Status_OK Then
                 _npts += 1
             End If
         Next
@@ -93,7 +93,7 @@ Public Class ReverbFilter3
         Dim theta As Single
         Dim pow As Single
         For i = 0 To T60s.Length - 1
-            If T60s(i).Status = SpecStatus.InSpectrum Then
+            If T60s(i).Status = SpecStatus.Status_OK Then
                 ' Loss in dB per pass: a pass lasts DelaySamples / SampleRate seconds, and the RT
                 ' is the time taken to fall 60 dB. Example: 1500 samples at 48000 Hz with an RT of
                 ' 1 s give -1.875 dB. A zero RT divides by zero.
@@ -166,7 +166,7 @@ Public Class ReverbFilter3
         Dim saveIndex As Integer
         Dim lev() As SpecValue = RT.Levels
         For i = 0 To n - 1
-            If lev(i).Status = SpecStatus.InSpectrum Then
+            If lev(i).Status = SpecStatus.Status_OK Then
                 nPtsSaved += 1
                 saveIndex = i
             End If
@@ -178,7 +178,7 @@ Public Class ReverbFilter3
         freqs = interpSpec.Frequencies
 
         For i = 0 To saveIndex
-            If lev(i).Status = SpecStatus.InSpectrum Then
+            If lev(i).Status = SpecStatus.Status_OK Then
                 interpSpec.SetLevel(lev(i).Level, freqin(i))
             End If
         Next

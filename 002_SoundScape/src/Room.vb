@@ -99,6 +99,8 @@ Public Class Room
 
     Public Sub RemovePath(Path As SoundPath)
         _paths.Remove(Path)
+        _mixRevIn.RemoveSender(Path.Outputs)
+        _mixDirectIn.RemoveSender(Path.Outputs)
     End Sub
 
     Public Sub ClearBuffers()
@@ -128,7 +130,7 @@ Public Class Room
             For i = 0 To freqs.Length - 1
                 sv = _rp.RT.LevelAt(freqs(i))
                 ' Bands with no RT are left unset in the result.
-                If sv.Status = SpecStatus.InSpectrum Then
+                If sv.Status = SpecStatus.Status_OK Then
                     result.SetLevel(ReverbIncrease(sv.Level), freqs(i))
                 End If
             Next
@@ -153,7 +155,7 @@ Public Class Room
         Dim RTAtFreq As SpecValue = _rp.RT.LevelAt(f)
 
         ' No RT at this frequency means no increase.
-        If RTAtFreq.Status <> SpecStatus.InSpectrum Then Return 0.0F
+        If RTAtFreq.Status <> SpecStatus.Status_OK Then Return 0.0F
 
         Return ReverbIncrease(RTAtFreq.Level)
 

@@ -172,9 +172,9 @@ Public Class TLFilter
                 s.TLFreq = _tlSpec.Frequencies
                 ReDim s.LVals(s.TLFreq.Length - 1)
                 For i = 0 To s.TLFreq.Length - 1
-                    ' Levels are negated. -999 marks a band whose status is not Normal, the same
+                    ' Levels are negated. -999 marks a band whose status is not Status_OK, the same
                     ' marker Rw keeps when no CPBSpectrum is given.
-                    If _tlSpec.Levels(i).Status = SpecStatus.Normal Then
+                    If _tlSpec.Levels(i).Status = SpecStatus.Status_OK Then
                         s.LVals(i) = -_tlSpec.Levels(i).Level
                     Else
                         s.LVals(i) = -999

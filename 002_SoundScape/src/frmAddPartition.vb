@@ -34,7 +34,7 @@ Public Class frmAddPartition
         Else
             Value = SpecControl.Spectrum.Rw
         End If
-        If Value.Status <> GALVENIA.Spectrum.SpecStatus.OK Then
+        If Value.Status <> GALVENIA.Spectrum.SpecStatus.Status_OK Then
             Me.txtRw.Text = ""
         ElseIf Me.labSumName.Text = "NRC" Then
             Me.txtRw.Text = Format$(Value.Level, "0.00")

@@ -1,5 +1,5 @@
 Imports GALVENIA.GraphicsV3
-Imports TLFilter
+Imports SoundScape.TLFilter
 
 Public Class frmShowSpectrum
 
@@ -11,7 +11,7 @@ Public Class frmShowSpectrum
         Private _info As New DrawInfoLine
         Private _visible As Boolean = True
         Private _layer As Layer
-        Private _drawmode As New DrawModeClass(DrawModeType.Absolute)
+        Private _drawmode As New DrawModeClass(DrawModeType.Normal)
         Private _x() As Single
         Private _y() As Single
 

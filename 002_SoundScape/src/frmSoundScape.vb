@@ -349,6 +349,27 @@ Public Class frmSoundScape
         Next
     End Sub
 
+    ''' <summary>
+    ''' Fills panProject with the six project controls in the order SizeProjectControls expects,
+    ''' joins them to the project and to each other, and sizes them.
+    ''' </summary>
+    Private Sub DrawProject()
+        panProject.Controls.Clear()
+        Dim background As New SoundSourcesCtrl(SoundClass.Background, _curProj.SoundSources)
+        Dim foreground As New SoundSourcesCtrl(SoundClass.Foreground, _curProj.SoundSources)
+        Dim paths As New SoundPathsCtrl(_curProj.SoundPaths)
+        Dim connections As New SourceConnectionsCtrl
+        connections.SetControls(background, foreground, paths)
+        connections.NewConnectionDelegate = AddressOf _curProj.NewSourceConnection
+        Dim room As New RoomCtrl(_curProj.Room, _curProj.RoomSurfaces)
+        ' The files hold no control for the room outputs, so a plain panel keeps their place.
+        Dim roomOutputs As New Panel
+        room.RoomChangedDelegate = Sub(sender) roomOutputs.Refresh()
+        paths.ResetRoomLevelDel = Sub(sender) room.ResetLevel()
+        panProject.Controls.AddRange(New Control() {background, foreground, paths, connections, room, roomOutputs})
+        SizeProjectControls()
+    End Sub
+
     Private Sub mnuFileNewProject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileNewProject.Click
 
         'If project already exists, ask about saving
@@ -502,7 +523,7 @@ Public Class frmSoundScape
                 If w.Length > 32 Then
                     Gps.Add(StripQuotes(w(7)))
                     Names.Add(StripQuotes(w(1)))
-                    Dim Spec As New GALVENIA.Spectrum.CPBSpectrum(GALVENIA.Spectrum.SpecBandwidth.ThirdOctave, 100, 5000)
+                    Dim Spec As New GALVENIA.Spectrum.CPBSpectrum(GALVENIA.Spectrum.SpecBandwidth.ThirdOct, 100, 5000)
                     Dim f() As Single = Spec.Frequencies
                     Dim i As Integer
                     For i = 0 To f.Length - 1
