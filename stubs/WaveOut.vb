@@ -52,8 +52,16 @@ Namespace NAudio.Wave
             Dim frames As Long = CLng(_clock.Elapsed.TotalSeconds * format.SampleRate) - _framesPlayed
             If frames <= 0 Then Exit Sub
             _framesPlayed += frames
-            Dim bytes(CInt(frames * format.BlockAlign) - 1) As Byte
-            Dim count As Integer = _provider.Read(bytes, 0, bytes.Length)
+            ' The device takes one of its buffers at a time.
+            Dim bufferFrames As Long = format.ConvertLatencyToByteSize(DesiredLatency \ NumberOfBuffers) \ format.BlockAlign
+            Do While frames > 0
+                Dim bytes(CInt(Math.Min(frames, bufferFrames) * format.BlockAlign) - 1) As Byte
+                Write(bytes, _provider.Read(bytes, 0, bytes.Length), format)
+                frames -= bytes.Length \ format.BlockAlign
+            Loop
+        End Sub
+
+        Private Shared Sub Write(ByVal bytes As Byte(), ByVal count As Integer, ByVal format As WaveFormat)
             Dim fileName As String = Environment.GetEnvironmentVariable("WAVEOUT_FILE")
             If String.IsNullOrEmpty(fileName) Then Exit Sub
             If _file Is Nothing Then _file = New WaveFileWriter(fileName, format)

@@ -381,8 +381,8 @@ Public Class Library
     End Sub
 
     Private Sub MakeSavePath()
-        ' Keeps everything up to and including the last backslash, so D:\Lib\a.xml gives D:\Lib\.
-        Dim Path As String = Left(_saveLocation, InStrRev(_saveLocation, "\"))
+        ' The folder the library file goes in, so D:\Lib\a.xml gives D:\Lib.
+        Dim Path As String = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(_saveLocation))
         Dim DirInfo As DirectoryInfo = New DirectoryInfo(Path)
         If Not DirInfo.Exists Then
             Directory.CreateDirectory(Path)

@@ -266,7 +266,7 @@ Public Class WAVSource
                         bytes(BytesRead + s) = newb(s)
                     Next
                     BytesRead += newBytes
-                    BytesLeft = 2 * _bufferSize - BytesRead
+                    BytesLeft = NumBytes - BytesRead
                 End While
             Else
                 ' eof

@@ -156,7 +156,7 @@ Public Class frmSoundScape
     Private Sub cmdCalibrate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCalibrate.Click
 
         Dim frmCalibrate As New frmCalibrate
-        Audio.Player.Stop()
+        If Audio.Player.Playing Then Audio.Player.Stop()
         frmCalibrate.ShowDialog()
         frmCalibrate.Dispose()
         ' The room is reconnected to the player after calibration. Playback is not restarted.
@@ -270,12 +270,11 @@ Public Class frmSoundScape
     End Function
 
     ''' <summary>
-    ''' Creates the folder part of the path, up to the last backslash. "C:\Proj\a.ssp" gives
-    ''' "C:\Proj\".
+    ''' Creates the folder the project file goes in. "C:\Proj\a.ssp" gives "C:\Proj".
     ''' </summary>
     Private Sub MakeSavePath()
 
-        Dim dirpath As String = Strings.Left(_curProjFile, InStrRev(_curProjFile, "\"))
+        Dim dirpath As String = Path.GetDirectoryName(Path.GetFullPath(_curProjFile))
         Dim di As New IO.DirectoryInfo(dirpath)
         If Not di.Exists Then System.IO.Directory.CreateDirectory(dirpath)
 

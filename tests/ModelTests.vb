@@ -1,0 +1,124 @@
+Imports System.IO
+Imports System.Xml.Serialization
+Imports GALVENIA.Spectrum
+Imports SoundScape
+Imports Xunit
+
+''' <summary>
+''' A sender of a constant value in every sample, to feed the program's audio stages; NaN sends
+''' no buffer.
+''' </summary>
+Friend Class ConstantSender
+    Implements IAudioSender
+    Private ReadOnly _value As Single
+    Public Sub New(ByVal Value As Single)
+        _value = Value
+    End Sub
+    Public ReadOnly Property BufferSize As Long = 16 Implements IAudioSender.BufferSize
+    Public ReadOnly Property Rate As Integer = 44100 Implements IAudioSender.Rate
+    Public ReadOnly Property Channels As Short = 2 Implements IAudioSender.Channels
+    Public Sub SendAudio(ByVal Receiver As IAudioReceiver) Implements IAudioSender.SendAudio
+        If Single.IsNaN(_value) Then Receiver.AcceptAudio(Nothing, Me) : Exit Sub
+        Dim b()() As Single = {Enumerable.Repeat(_value, 16).ToArray(), Enumerable.Repeat(_value, 16).ToArray()}
+        Receiver.AcceptAudio(b, Me)
+    End Sub
+End Class
+
+Friend Class BufferCatcher
+    Implements IAudioReceiver
+    Public Buffer As Single()()
+    Public Sub AddSender(ByVal Sender As IAudioSender) Implements IAudioReceiver.AddSender
+    End Sub
+    Public Sub AcceptAudio(ByVal buffer As Single()(), ByVal Sender As IAudioSender) Implements IAudioReceiver.AcceptAudio
+        Me.Buffer = buffer
+    End Sub
+End Class
+
+Public Class ModelTests
+    <Fact>
+    Public Sub SettingsSurviveARestartWithTheNewestRecentFileFirst()
+        Settings.Read(False)
+        Dim level As Single = Settings.LevelCal
+        Settings.AddRecentFile("a.ssp")
+        Settings.AddRecentFile("b.ssp")
+        Settings.AddRecentFile("a.ssp")
+        Settings.LevelCal = 61
+        Settings.Read(False)
+        Assert.Equal("a.ssp", Settings.RecentFile(0))
+        Assert.Equal("b.ssp", Settings.RecentFile(1))
+        Assert.NotEqual("a.ssp", Settings.RecentFile(2))
+        Assert.Equal(61.0F, Settings.LevelCal)
+        Settings.LevelCal = level
+    End Sub
+
+    <Fact>
+    Public Sub ProjectSavesAndOpensAgainWithItsPathsAndSurfaces()
+        Dim proj As New Project
+        proj.SoundSources.Add(New SoundSource With {.DisplayName = "one"})
+        proj.SoundSources.Add(New SoundSource With {.DisplayName = "two"})
+        proj.SoundSources(1).SoundPathHandles.Add(2)
+        Dim tl As New PartitionType With {.DisplayName = "wall", .TLSpec = FilterTests.TLSpectrum()}
+        proj.SoundPaths.Add(New SoundPath With {.PathType = PathType.Partition, .PartitionType = tl})
+        proj.SoundPaths.Add(New SoundPath With {.PathType = PathType.Distance, .Distance = 4})
+        proj.Room.Properties.Length = 7
+        proj.RoomSurfaces.Add(New RoomSurface("floor", 70, New WallFinish With {.AbsSpectrum = Absorption(0.2F)}))
+        proj.RoomSurfaces.RoomVolume = 210
+
+        Dim serializer As New XmlSerializer(GetType(Project))
+        Dim stream As New MemoryStream
+        serializer.Serialize(stream, proj)
+        stream.Position = 0
+        Dim copy As Project = CType(serializer.Deserialize(stream), Project)
+
+        Assert.Equal(2, copy.SoundSources.Count)
+        Assert.Equal(2, copy.SoundSources(1).SoundPathHandles(0))
+        Assert.Equal(2, copy.SoundPaths.Count)
+        Assert.Equal(1, copy.SoundPaths(0).Handle)
+        Assert.Equal(tl.TLSpec(1000).Level, copy.SoundPaths(0).PartitionType.TLSpec(1000).Level)
+        Assert.Equal(4.0F, copy.SoundPaths(1).Distance)
+        Assert.Equal(7.0F, copy.Room.Properties.Length)
+        Assert.Equal(proj.RoomSurfaces.RT()(500).Level, copy.RoomSurfaces.RT()(500).Level)
+    End Sub
+
+    Friend Shared Function Absorption(ByVal coefficient As Single) As CPBSpectrum
+        Dim spec As New CPBSpectrum(SpecBandwidth.Octave, 63, 8000)
+        spec.SetLevels(Enumerable.Repeat(coefficient, 8).ToArray(), 63)
+        Return spec
+    End Function
+
+    <Fact>
+    Public Sub RoomSurfacesGiveSabinesReverberationTime()
+        Dim rs As New RoomSurfaces With {.RoomVolume = 200}
+        rs.Add(New RoomSurface("walls", 60, New WallFinish With {.AbsSpectrum = Absorption(0.5F)}))
+        rs.Add(New RoomSurface("ceiling", 40, New WallFinish With {.AbsSpectrum = Absorption(0.5F)}))
+        Dim rt As CPBSpectrum = rs.RT()
+        Assert.Equal(6, rt.NBands)
+        Assert.Equal(0.161 * 200 / 50, rt(125).Level, 3)
+        Assert.Equal(0.161 * 200 / 50, rt(4000).Level, 3)
+    End Sub
+
+    <Fact>
+    Public Sub MixerSumsItsSendersAndTreatsAMissingBufferAsSilence()
+        Dim mix As New Mixer
+        Assert.Equal(0, mix.Rate)
+        mix.AddSender(New ConstantSender(0.25F))
+        mix.AddSender(New ConstantSender(0.5F))
+        mix.AddSender(New ConstantSender(Single.NaN))
+        Dim catcher As New BufferCatcher
+        mix.SendAudio(catcher)
+        Assert.Equal(2, catcher.Buffer.Length)
+        Assert.Equal(0.75F, catcher.Buffer(1)(15))
+    End Sub
+
+    <Fact>
+    Public Sub PrimesAverageCloseToTheTargetOrAreNothingForATinyRoom()
+        Dim sets()() As Integer = Primes.AveragingClosestTo(480, 25)
+        Assert.Equal(2, sets.Length)
+        For Each s As Integer() In sets
+            Assert.Equal(25, s.Distinct().Count())
+            Assert.InRange(s.Average(), 432, 528)
+        Next
+        Assert.Empty(sets(0).Intersect(sets(1)))
+        Assert.Null(Primes.AveragingClosestTo(5, 25))
+    End Sub
+End Class
