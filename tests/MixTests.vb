@@ -75,3 +75,16 @@ Public Class MixTests
         Assert.True(src.CanConnectPath(New SoundPath With {.PathType = PathType.Distance}))
     End Sub
 End Class
+
+Public Class PathFormTests
+    <Fact>
+    Public Sub NewPathIsAddedFromTheDialogWithAnEmptyPartitionLibrary()
+        Settings.Read(False)
+        Using frm As New frmAddEditPath(New SoundPath, False, False)
+            Dim path As SoundPath = frm.Path
+            Assert.Equal(PathType.Distance, path.PathType)
+            Assert.Null(path.PartitionType)
+            Assert.Equal("Source at 1.0 m", path.DisplayName)
+        End Using
+    End Sub
+End Class

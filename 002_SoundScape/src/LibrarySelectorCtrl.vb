@@ -93,8 +93,9 @@ Public Class LibrarySelectorCtrl
 
     Public ReadOnly Property SelectedItem() As LibraryItem
         Get
-            ' With no item selected the index is -1, and the group indexer returns Nothing.
-            Return _groups.Group(_currentGroupName)(lstItems.SelectedIndex)
+            ' With no item selected the index is -1, and the group indexer returns Nothing; an
+            ' empty library has no group and gives Nothing too.
+            Return _groups.Group(_currentGroupName)?(lstItems.SelectedIndex)
         End Get
     End Property
 
