@@ -13,6 +13,8 @@ Public Class frmCalibrate
         gpB.Top = 0
 
         Me.Height = 350 : gpA.Height = 272 : gpB.Height = 272
+        ' The hidden button is not moved with the form's bottom edge, so it is put beside Exit.
+        cmdCalOn.Top = cmdExit.Top
 
         lblGp1.Text = "This allows you to set the volume control on your computer, or on your external speakers if you have them, " & _
         "so that the SPL you hear approximately matches the SPL values shown on the screen." & _LN & _LN & "You can find the computer's volume control under:" & _LN & "Programs - Accessories - Entertainment" & _LN & _
