@@ -19,3 +19,28 @@ Public Class CalibrationTests
         End Using
     End Sub
 End Class
+
+Public Class ProjectFormTests
+    Private Shared Function CurrentProject(ByVal frm As frmSoundScape) As Project
+        Return CType(GetType(frmSoundScape).GetField("_curProj", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Project)
+    End Function
+
+    <Fact>
+    Public Sub OpeningAMissingFileKeepsTheProjectAndCancelKeepsTheWindow()
+        Dim frm As New frmSoundScape
+        frm.Show()
+        frm.mnuFileNewProject.PerformClick()
+        Dim proj As Project = CurrentProject(frm)
+        Dim open As Reflection.MethodInfo = GetType(frmSoundScape).GetMethod("OpenProject", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim texts As List(Of String) = MessagesDuring(Sub() open.Invoke(frm, {"/nowhere/gone.ssp"}))
+        Assert.Equal({"File /nowhere/gone.ssp does not exist."}, texts)
+        Assert.Same(proj, CurrentProject(frm))
+
+        proj.SoundPaths.Dirty = True
+        texts = MessagesDuring(Sub() frm.Close(), DialogResult.Cancel)
+        Assert.Equal({"Save changes to current project before closing?"}, texts)
+        Assert.True(frm.Visible)
+        MessagesDuring(Sub() frm.Close(), DialogResult.No)
+        Assert.False(frm.Visible)
+    End Sub
+End Class

@@ -65,6 +65,15 @@ Public Class MixTests
     End Sub
 
     <Fact>
+    Public Sub MutedSourceLeavesTheMix()
+        Dim src As SoundSource = SourceOf(SineFile(1000, 0.5, 2), SourceLocation.DiffuseInRoom, 70)
+        Connected(src, New SoundPath With {.PathType = PathType.DiffuseInRoom})
+        Dim heard As Double = PlayedLevel(2)
+        src.Muted = True
+        Assert.True(heard - PlayedLevel(4) > 40)
+    End Sub
+
+    <Fact>
     Public Sub SourceRefusesAPathThatDoesNotSuitItsLocation()
         Dim src As New SoundSource With {.Location = SourceLocation.PointInRoom}
         Dim proj As New Project
