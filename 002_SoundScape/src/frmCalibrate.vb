@@ -55,6 +55,8 @@ Public Class frmCalibrate
 
     Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
 
+        ' Setting the result ends ShowDialog, which hiding alone does not do under Mono.
+        Me.DialogResult = DialogResult.Cancel
         Me.Hide()
 
     End Sub

@@ -325,6 +325,8 @@ Public Class frmEditLibrary
 
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         ' Edits are applied to _lib as they are made, so closing has nothing to save or cancel.
+        ' Setting the result ends ShowDialog, which hiding alone does not do under Mono.
+        Me.DialogResult = DialogResult.Cancel
         Me.Hide()
     End Sub
 End Class
