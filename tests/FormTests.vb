@@ -43,4 +43,45 @@ Public Class ProjectFormTests
         MessagesDuring(Sub() frm.Close(), DialogResult.No)
         Assert.False(frm.Visible)
     End Sub
+
+    <Fact>
+    Public Sub SavedProjectOpensAgainFromRecentProjects()
+        Using frm As New frmSoundScape
+            frm.Show()
+            frm.mnuFileNewProject.PerformClick()
+            Dim proj As Project = CurrentProject(frm)
+            proj.SoundPaths.Add(New SoundPath With {.PathType = PathType.DiffuseInRoom, .DisplayName = "diffuse"})
+            proj.Room.Properties.Height = 4
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString(), "saved.ssp")
+            GetType(frmSoundScape).GetField("_curProjFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, file)
+            frm.mnuFileSaveProj.PerformClick()
+            Assert.True(IO.File.Exists(file))
+            Assert.EndsWith(": " & file, frm.Text)
+
+            frm.mnuFileNewProject.PerformClick()
+            Assert.Equal(file, frm.mnuFileRecentProj.MenuItems(0).Text)
+            frm.mnuFileRecentProj.MenuItems(0).PerformClick()
+            Dim opened As Project = CurrentProject(frm)
+            Assert.NotSame(proj, opened)
+            Assert.Equal("diffuse", opened.SoundPaths(0).DisplayName)
+            Assert.Equal(4.0F, opened.Room.Properties.Height)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RoomRefusesAReverberationTimeOfZero()
+        Using frm As New frmSoundScape
+            frm.Show()
+            frm.mnuFileNewProject.PerformClick()
+            Dim room As RoomCtrl = CType(frm.panProject.Controls(4), RoomCtrl)
+            Dim box As GALVENIA.Spectrum.SpecValueControl = room.specRT.Controls.OfType(Of GALVENIA.Spectrum.SpecValueControl)().First(Function(c) c.Frequency = 1000)
+            box.Value = New GALVENIA.Spectrum.SpecValue(0, GALVENIA.Spectrum.SpecStatus.Status_OK)
+            Dim texts As List(Of String) = MessagesDuring(Sub() room.specRT.ValueChanged(box))
+            Assert.Equal({"Invalid reverberation time."}, texts)
+            Assert.Equal(0.5F, CurrentProject(frm).Room.Properties.RT(1000).Level)
+            box.Value = New GALVENIA.Spectrum.SpecValue(0.8F, GALVENIA.Spectrum.SpecStatus.Status_OK)
+            room.specRT.ValueChanged(box)
+            Assert.Equal(0.8F, CurrentProject(frm).Room.Properties.RT(1000).Level)
+        End Using
+    End Sub
 End Class
