@@ -74,6 +74,18 @@ Public Class MixTests
     End Sub
 
     <Fact>
+    Public Sub RemovedConnectionLeavesTheMixSilentWhilePlaying()
+        Dim src As SoundSource = SourceOf(SineFile(1000, 0.5, 2), SourceLocation.DiffuseInRoom, 70)
+        Dim path As New SoundPath With {.PathType = PathType.DiffuseInRoom}
+        Connected(src, path)
+        Audio.Player.Play()
+        src.RemovePath(path)
+        Assert.True(Audio.Player.Playing)
+        Assert.Equal(0, path.NSources())
+        Assert.True(PlayedLevel(4) < -100)
+    End Sub
+
+    <Fact>
     Public Sub SourceRefusesAPathThatDoesNotSuitItsLocation()
         Dim src As New SoundSource With {.Location = SourceLocation.PointInRoom}
         Dim proj As New Project

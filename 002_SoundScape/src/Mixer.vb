@@ -1,12 +1,14 @@
 ''' <summary>
 ''' Sums several senders into one stream. Each send pulls one buffer from every sender and passes
 ''' on their sum; a sender with no buffer to give counts as silence. The format is that of the
-''' first sender, and all 0 while there is none.
+''' first sender, and all 0 before there is one; once the last has been removed the mix is
+''' silence in its format.
 ''' </summary>
 Public Class Mixer
     Implements IAudioReceiver, IAudioSender
 
     Private _senders As New List(Of IAudioSender)
+    Private _lastSender As IAudioSender
     Private _sum As Single()()
 
     Public Sub AddSender(ByVal Sender As IAudioSender) Implements IAudioReceiver.AddSender
@@ -14,8 +16,13 @@ Public Class Mixer
     End Sub
 
     Public Sub RemoveSender(ByVal Sender As IAudioSender)
-        _senders.Remove(Sender)
+        If _senders.Remove(Sender) And _senders.Count = 0 Then _lastSender = Sender
     End Sub
+
+    Private Function FormatSender() As IAudioSender
+        If _senders.Count > 0 Then Return _senders(0)
+        Return _lastSender
+    End Function
 
     Public ReadOnly Property SendersCount() As Integer
         Get
@@ -25,19 +32,19 @@ Public Class Mixer
 
     Public ReadOnly Property BufferSize() As Long Implements IAudioSender.BufferSize
         Get
-            If _senders.Count > 0 Then Return _senders(0).BufferSize
+            If FormatSender() IsNot Nothing Then Return FormatSender().BufferSize
         End Get
     End Property
 
     Public ReadOnly Property Channels() As Short Implements IAudioSender.Channels
         Get
-            If _senders.Count > 0 Then Return _senders(0).Channels
+            If FormatSender() IsNot Nothing Then Return FormatSender().Channels
         End Get
     End Property
 
     Public ReadOnly Property Rate() As Integer Implements IAudioSender.Rate
         Get
-            If _senders.Count > 0 Then Return _senders(0).Rate
+            If FormatSender() IsNot Nothing Then Return FormatSender().Rate
         End Get
     End Property
 
