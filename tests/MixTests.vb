@@ -108,4 +108,21 @@ Public Class PathFormTests
             Assert.Equal("Source at 1.0 m", path.DisplayName)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PathAndSourceDialogsRefuseInvalidNumbers()
+        Settings.Read(False)
+        Using frm As New frmAddEditPath(New SoundPath, False, False)
+            frm.Show()
+            frm.txtDistance.Text = "0"
+            Assert.Equal({"Invalid Distance specified"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            Assert.NotEqual(DialogResult.OK, frm.DialogResult)
+        End Using
+        Using frm As New frmAddEditSource(New SoundSource, SoundClass.Background, False)
+            frm.Show()
+            frm.txtSPL.Text = "loud"
+            Assert.Equal({"Invalid SPL specified"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            Assert.NotEqual(DialogResult.OK, frm.DialogResult)
+        End Using
+    End Sub
 End Class
