@@ -378,7 +378,10 @@ Public Class RoomCtrl
 
             specRT.Spectrum = S.RT()
 
-            _room.Properties.RT = S.RT()
+            ' Set through Properties, so a connected room rebuilds its reverberator with the new RT.
+            Dim RP As ReverberatorProps = _room.Properties.Clone
+            RP.RT = S.RT()
+            _room.Properties = RP
 
             ResetLevel()
 
