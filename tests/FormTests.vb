@@ -85,3 +85,17 @@ Public Class ProjectFormTests
         End Using
     End Sub
 End Class
+
+Public Class ReverbFormTests
+    <Fact>
+    Public Sub ReverbDialogShowsItsSurfacesAndNeedsAVolume()
+        Dim rs As New RoomSurfaces With {.RoomVolume = 300}
+        rs.Add(New RoomSurface("Floor", 100, New WallFinish With {.DisplayName = "Carpet", .AbsSpectrum = ModelTests.Absorption(0.4F)}))
+        Using frm As New frmCalcReverb(rs)
+            frm.Show()
+            Assert.InRange(frm.specRT.Spectrum(1000).Level, 1.2, 1.21)
+            frm.txtRoomVolume.Text = ""
+            Assert.Equal({"Room volume not set"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+        End Using
+    End Sub
+End Class

@@ -101,6 +101,10 @@ Public Class frmCalcReverb
             row(3) = Format(_rs.Item(i).Finish.AbsSpectrum.NRC.Level, "0.00")
             _dt.Rows.Add(row)
         Next i
+        ' Binding again makes Mono's grid take the new rows; without it the grid keeps none and
+        ' fails when it gets the focus.
+        grdCalc.DataSource = Nothing
+        grdCalc.DataSource = _dt
         grdCalc.Update()
 
         specRT.Spectrum = _rs.RT()
