@@ -99,3 +99,23 @@ Public Class ReverbFormTests
         End Using
     End Sub
 End Class
+
+Public Class PartitionFormTests
+    <Fact>
+    Public Sub WallFinishDialogNeedsANameAndLevelsAndShowsTheNRC()
+        Using frm As New frmAddPartition
+            frm.SetAsWallFinish()
+            frm.Show()
+            Assert.Equal({"Name must be specified"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            frm.txtName.Text = "Tiles"
+            Assert.Equal({"Spectrum has not been set"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            For Each box As GALVENIA.Spectrum.SpecValueControl In frm.SpecControl.Controls.OfType(Of GALVENIA.Spectrum.SpecValueControl)()
+                box.Value = New GALVENIA.Spectrum.SpecValue(0.3F, GALVENIA.Spectrum.SpecStatus.Status_OK)
+                frm.SpecControl.ValueChanged(box)
+            Next
+            Assert.Equal("0.30", frm.txtRw.Text)
+            frm.cmdOK.PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        End Using
+    End Sub
+End Class
