@@ -85,12 +85,11 @@ Public Class IIRFilterFromTL
     'Designs the filter from the TL spectrum variable
     Public Sub New(ByVal TLVals As CPBSpectrum, ByVal SampleRate As Double, ByVal FilterOrder As Integer)
 
-        Dim Num() As Double, Den() As Double, MinCoeffs() As Double
+        Dim Num() As Double, Den() As Double
         Dim IIROnly_PGain() As Double
         Dim NCoeffs As Integer
         Dim Solver As DownhillSimplexSolver
         Dim i As Integer, LengthConstraint As Double
-        Dim Coeffs As FilterCoefficients
 
         _order = FilterOrder
 
