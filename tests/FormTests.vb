@@ -3,7 +3,7 @@ Imports Xunit
 
 Public Class CalibrationTests
     <Fact>
-    Public Sub CalibrationNoisePlaysAtTheLevelTheSettingsGive()
+    Public Sub CalibrationNoisePlaysAtTheLevelTheSettingsGiveAround1kHz()
         Settings.Read(False)
         Using frm As New frmCalibrate
             frm.Show()
@@ -11,8 +11,15 @@ Public Class CalibrationTests
             Assert.True(frm.cmdCalOn.Visible)
             frm.cmdCalOn.PerformClick()
             Assert.True(Audio.Player.Playing)
-            Dim level As Double = MixTests.PlayedLevel(2)
+            Dim noise As Single() = MixTests.Played(2)
+            Dim level As Double = LevelDb(noise, noise.Length \ 2)
             Assert.InRange(level, Settings.LevelCal - Settings.FSDCal - 3, Settings.LevelCal - Settings.FSDCal + 3)
+            Dim left(16383) As Double
+            For i As Integer = 0 To left.Length - 1
+                left(i) = noise(noise.Length - 2 * left.Length + 2 * i)
+            Next
+            Dim spec As GALVENIA.Spectrum.CPBSpectrum = New GALVENIA.Spectrum.FFTAnalyser(44100, 100, 5000).Spectrum(left)
+            Assert.Equal(1000.0F, spec.Frequencies.OrderByDescending(Function(f) spec(f).Level).First())
             Audio.Player.Play()
             frm.cmdCalOn.PerformClick()
             Assert.False(Audio.Player.Playing)

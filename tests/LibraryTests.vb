@@ -99,12 +99,31 @@ End Class
 
 Public Class HelpMenuTests
     <Fact>
-    Public Sub HelpOpenReportsAMissingFileAndAboutShowsTheVersion()
+    Public Sub HelpOpenHandsTheFileToTheViewerOrReportsItMissingAndAboutShowsTheVersion()
+        ' A recording xdg-open comes first on the path.
+        Dim bin As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
+        IO.Directory.CreateDirectory(bin)
+        Dim opened As String = IO.Path.Combine(bin, "opened")
+        IO.File.WriteAllText(IO.Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & IO.Path.Combine(bin, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & IO.Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Dim help As String = Settings.DefaultHelpFolder & "SoundScape_Help.pdf"
         Using frm As New frmSoundScape
             frm.Show()
-            Dim texts As List(Of String) = MessagesDuring(Sub() frm.mnuHelpOpen.PerformClick())
-            Assert.Single(texts)
-            Assert.EndsWith("SoundScape_Help.pdf' was not found", texts(0))
+            Assert.Empty(MessagesDuring(Sub() frm.mnuHelpOpen.PerformClick()))
+            For i As Integer = 1 To 50
+                If IO.File.Exists(opened) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal(help, IO.File.ReadAllText(opened))
+            IO.File.Move(help, help & ".away")
+            Dim texts As List(Of String)
+            Try
+                texts = MessagesDuring(Sub() frm.mnuHelpOpen.PerformClick())
+            Finally
+                IO.File.Move(help & ".away", help)
+            End Try
+            Assert.Equal({"File '" & help & "' was not found"}, texts)
             Dim title As String = ""
             MessagesDuring(Sub() frm.mnuHelpAbout.PerformClick(), handle:=Sub(f)
                                                                           title = f.Text

@@ -26,6 +26,12 @@ Public Class MixTests
 
     ''' <summary>Pulls seconds of sound from the player and returns the level of its second half in dB.</summary>
     Public Shared Function PlayedLevel(ByVal seconds As Double) As Double
+        Dim buffer As Single() = Played(seconds)
+        Return LevelDb(buffer, buffer.Length \ 2)
+    End Function
+
+    ''' <summary>Pulls seconds of sound from the player, as the interleaved stereo samples.</summary>
+    Public Shared Function Played(ByVal seconds As Double) As Single()
         Dim buffer(CInt(seconds * 44100) * 2 - 1) As Single
         Audio.Player.Play()
         ' As the device does, a buffer of 0.1 s at a time.
@@ -35,7 +41,7 @@ Public Class MixTests
             Array.Copy(chunk, 0, buffer, offset, Math.Min(chunk.Length, buffer.Length - offset))
         Next
         Audio.Player.Stop()
-        Return LevelDb(buffer, buffer.Length \ 2)
+        Return buffer
     End Function
 
     <Fact>

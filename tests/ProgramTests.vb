@@ -26,7 +26,9 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub NewProjectFillsThePanelWithTheSixProjectControls()
+    Public Sub NewProjectFillsThePanelWithTheSixProjectControlsAndPlaysNothing()
+        ' The player holds an earlier project's mix.
+        MixTests.Connected(MixTests.SourceOf(SineFile(1000, 0.5, 2), SourceLocation.DiffuseInRoom, 70), New SoundPath With {.PathType = PathType.DiffuseInRoom})
         Using frm As New frmSoundScape
             frm.Show()
             frm.mnuFileNewProject.PerformClick()
@@ -34,6 +36,8 @@ Public Class ProgramTests
             Assert.EndsWith(": New Project", frm.Text)
             Assert.Equal(6, frm.panProject.Controls.Count)
             Assert.IsType(Of RoomCtrl)(frm.panProject.Controls(4))
+            frm.cmdPlay.PerformClick()
+            Assert.False(Audio.Player.Playing)
         End Using
     End Sub
 End Class

@@ -76,7 +76,7 @@ Public Class Resonator
     End Sub
     Private Function DoResonator(ByVal BufferIn As Single()()) As Single()()
         Dim A1, A2, A0, f As Double
-        f = Pi * _fc / _rate
+        f = 2 * Pi * _fc / _rate
         ' Together A1 and A2 place the poles at radius R. A0 folds in the (1 - R^2)/2
         ' normalisation and the measured gain.
         A1 = 2 * _R * Cos(f)

@@ -125,8 +125,9 @@ Public Class frmSoundScape
         If _curProj Is Nothing Then Exit Sub
         If Audio.Player.Playing Then Exit Sub
         ' The project is reconnected to the player on every play. A press while already playing is
-        ' ignored.
+        ' ignored, and a room with nothing connected plays nothing.
         _curProj.ConnectPlayer()
+        If Not _curProj.Room.IsConnected Then Exit Sub
         Audio.Player.Play()
 
     End Sub
@@ -629,13 +630,17 @@ Public Class frmSoundScape
     Private Sub mnuHelpOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpOpen.Click
 
         ' The folder setting is joined to the file name as it stands, so it must end with a path
-        ' separator. Process.Start opens the file with its associated viewer.
+        ' separator. The file is opened with its associated viewer; on Unix, xdg-open finds it.
         Dim s As String = Settings.DefaultHelpFolder & _helpFile
         If Not IO.File.Exists(s) Then
             MessageBox.ShowBox("File '" & s & "' was not found", MessageBoxButtons.OK)
             Exit Sub
         End If
-        System.Diagnostics.Process.Start(s)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", """" & s & """")
+        Else
+            System.Diagnostics.Process.Start(s)
+        End If
 
     End Sub
 
