@@ -47,6 +47,9 @@ Public Class ProjectFormTests
         texts = MessagesDuring(Sub() frm.Close(), DialogResult.Cancel)
         Assert.Equal({"Save changes to current project before closing?"}, texts)
         Assert.True(frm.Visible)
+        ' Yes with the Save As dialog cancelled saves nothing, so the window stays.
+        texts = MessagesDuring(Sub() frm.Close(), DialogResult.Yes, Sub(f) f.DialogResult = DialogResult.Cancel)
+        Assert.True(frm.Visible)
         MessagesDuring(Sub() frm.Close(), DialogResult.No)
         Assert.False(frm.Visible)
     End Sub
@@ -103,6 +106,28 @@ Public Class ReverbFormTests
             Assert.InRange(frm.specRT.Spectrum(1000).Level, 1.2, 1.21)
             frm.txtRoomVolume.Text = ""
             Assert.Equal({"Room volume not set"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            frm.txtRoomVolume.Text = "1,000"
+            Assert.Equal(1000.0F, rs.RoomVolume)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveTakesTheSurfaceOfTheRowShownAfterASortAndASurfaceReadsItsArea()
+        Dim finish As New WallFinish With {.DisplayName = "Carpet", .AbsSpectrum = ModelTests.Absorption(0.4F)}
+        Dim rs As New RoomSurfaces With {.RoomVolume = 300}
+        rs.Add(New RoomSurface("Floor", 100, finish))
+        rs.Add(New RoomSurface("Wall", 50, finish))
+        Using frm As New frmCalcReverb(rs)
+            frm.Show()
+            ' A click on the name column's header sorts the table's view by it.
+            frm.grdCalc.DataSource.DefaultView.Sort = "[Surface Name] DESC"
+            frm.grdCalc.CurrentRowIndex = 0
+            frm.cmdRemoveSurface.PerformClick()
+            Assert.Equal("Floor", rs.Item(0).Name)
+        End Using
+        Using frm As New frmNewRoomSurface(rs.Item(0))
+            frm.txtSurfaceArea.Text = "1,000"
+            Assert.Equal(1000.0F, frm.RoomSurface().Area)
         End Using
     End Sub
 End Class

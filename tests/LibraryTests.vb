@@ -69,6 +69,14 @@ Public Class LibraryTests
             Dim cancelled As WallFinishLibrary = Nothing
             MessagesDuring(Sub() cancelled = New WallFinishLibrary, handle:=Sub(f) f.DialogResult = DialogResult.Cancel)
             Assert.False(cancelled.Exists)
+
+            ' A library that cannot be read is left as it is when a group is added.
+            File.WriteAllText(missing, "<not a library")
+            Settings.LibraryFile(LibraryItemType.WallFinish) = missing
+            Dim unread As WallFinishLibrary = Nothing
+            Assert.Single(MessagesDuring(Sub() unread = New WallFinishLibrary))
+            unread.AddGroup("Walls")
+            Assert.Equal("<not a library", File.ReadAllText(missing))
         Finally
             File.Move(defaultFile & ".moved", defaultFile)
             Settings.LibraryFile(LibraryItemType.WallFinish) = ""
@@ -87,12 +95,19 @@ Public Class SettingsFormTests
             Dim texts As List(Of String) = MessagesDuring(Sub() frm.cmdOK.PerformClick())
             Assert.Equal({"Calibration level must be at least 10 dB below peak level"}, texts)
             Assert.Equal(70.0F, Settings.LevelCal)
-            frm.txtLevelCal.Text = "60"
-            frm.cmdOK.PerformClick()
+            ' Where the decimal sign is a comma, the level keeps its fraction.
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                frm.txtLevelCal.Text = "60,5"
+                frm.cmdOK.PerformClick()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
             Assert.Equal(DialogResult.OK, frm.DialogResult)
         End Using
         Settings.Read(False)
-        Assert.Equal(60.0F, Settings.LevelCal)
+        Assert.Equal(60.5F, Settings.LevelCal)
         Settings.LevelCal = 70
     End Sub
 End Class

@@ -124,6 +124,13 @@ Public Class PathFormTests
             Assert.Equal({"Invalid Distance specified"}, MessagesDuring(Sub() frm.cmdOK.PerformClick()))
             Assert.NotEqual(DialogResult.OK, frm.DialogResult)
         End Using
+        ' A diffuse path hides its distance, so that is not checked.
+        Using frm As New frmAddEditPath(New SoundPath With {.PathType = PathType.DiffuseInRoom}, False, False)
+            frm.Show()
+            frm.txtDistance.Text = "0"
+            Assert.Empty(MessagesDuring(Sub() frm.cmdOK.PerformClick()))
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        End Using
         Using frm As New frmAddEditSource(New SoundSource, SoundClass.Background, False)
             frm.Show()
             frm.txtSPL.Text = "loud"

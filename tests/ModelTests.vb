@@ -16,10 +16,13 @@ Friend Class ConstantSender
     End Sub
     Public ReadOnly Property BufferSize As Long = 16 Implements IAudioSender.BufferSize
     Public ReadOnly Property Rate As Integer = 44100 Implements IAudioSender.Rate
-    Public ReadOnly Property Channels As Short = 2 Implements IAudioSender.Channels
+    Public Property Channels As Short = 2 Implements IAudioSender.Channels
     Public Sub SendAudio(ByVal Receiver As IAudioReceiver) Implements IAudioSender.SendAudio
         If Single.IsNaN(_value) Then Receiver.AcceptAudio(Nothing, Me) : Exit Sub
-        Dim b()() As Single = {Enumerable.Repeat(_value, 16).ToArray(), Enumerable.Repeat(_value, 16).ToArray()}
+        Dim b(Channels - 1)() As Single
+        For c As Integer = 0 To Channels - 1
+            b(c) = Enumerable.Repeat(_value, 16).ToArray()
+        Next
         Receiver.AcceptAudio(b, Me)
     End Sub
 End Class
@@ -108,6 +111,75 @@ Public Class ModelTests
         mix.SendAudio(catcher)
         Assert.Equal(2, catcher.Buffer.Length)
         Assert.Equal(0.75F, catcher.Buffer(1)(15))
+    End Sub
+
+    <Fact>
+    Public Sub StagesWaitingForTheirQueueSendNothingThatThePlayerAndMeterTake()
+        Dim player As New AudioPlayer_NAudio
+        player.AddSender(New ConstantSender(0.1F))
+        player.AcceptAudio(Nothing, Nothing)
+        Dim catcher As New BufferCatcher
+        Dim split As New Splitter({catcher})
+        Dim peaks As New List(Of Single)
+        split(catcher) = Sub(peak) peaks.Add(peak)
+        split.AddSender(New ConstantSender(Single.NaN))
+        split.SendAudio(catcher)
+        Assert.Null(catcher.Buffer)
+        Assert.Equal({0.0F}, peaks)
+    End Sub
+
+    <Fact>
+    Public Sub StereoReverberatorSendsTwoChannelsFromAMonoSender()
+        Dim rev As New StereoReverberator(New ReverberatorProps, 44100)
+        rev.AddSender(New ConstantSender(0.1F) With {.Channels = 1})
+        Assert.Equal(2S, rev.Channels)
+    End Sub
+
+    <Fact>
+    Public Sub ReverbFilterLosesPerPassWhatTheReverberationTimeGives()
+        Dim rt As New GALVENIA.Spectrum.CPBSpectrum(SpecBandwidth.Octave, 125, 4000)
+        rt.SetLevels(New Single() {1, 1, 1, 1, 1, 1}, 125)
+        ' 4410 samples at 44100 are 0.1 s, a tenth of the 60 dB fall: 6 dB.
+        Dim filt As New ReverbFilter3(rt, 4410, 44100, 2)
+        Assert.InRange(FilterTests.LossAt(filt, 1000), 5.8, 6.2)
+    End Sub
+
+    ''' <summary>Buffers a file sends before it reports it has stopped.</summary>
+    Private Shared Function BuffersUntilStopped(ByVal wav As WAVSource) As Integer
+        Dim stopped As Boolean = False
+        Dim sent As Integer = 0
+        Dim catcher As New BufferCatcher
+        wav.StoppedDelegate = Sub() stopped = True
+        wav.BufferDoneDel = Sub(peak) sent += 1
+        While Not stopped And sent < 20
+            wav.SendAudio(catcher)
+        End While
+        Return sent
+    End Function
+
+    <Fact>
+    Public Sub FileShorterThanTheQueuePlaysAndAFileRestartedPlaysToItsEndAgain()
+        Settings.Read(False)
+        Dim wav As WAVSource = Nothing
+        ' 4096-sample buffers: the first file fills one and a half, the second three and a half.
+        Assert.Empty(MessagesDuring(Sub() wav = New WAVSource(SineFile(1000, 0.5, 6144 / 44100), False)))
+        Assert.True(wav.Initialised)
+        Assert.Equal(2, BuffersUntilStopped(wav))
+        wav = New WAVSource(SineFile(1000, 0.5, 14336 / 44100), False)
+        Assert.Equal(4, BuffersUntilStopped(wav))
+        wav.ReStart()
+        Assert.Equal(4, BuffersUntilStopped(wav))
+        Assert.Single(MessagesDuring(Sub() wav = New WAVSource(SineFile(1000, 0.5, 1, 22050), False)))
+        Assert.False(wav.Initialised)
+    End Sub
+
+    <Fact>
+    Public Sub ClonedSourceKeepsItsOwnPaths()
+        Dim src As SoundSource = MixTests.SourceOf(SineFile(1000, 0.5, 1), SourceLocation.PointInRoom, 60)
+        src.SoundPathHandles.Add(1)
+        Dim copy As SoundSource = src.Clone
+        copy.SoundPathHandles.Add(2)
+        Assert.Equal(1, src.SoundPathHandles.Count)
     End Sub
 
     <Fact>

@@ -106,6 +106,8 @@ Public Class AudioPlayer_NAudio
         Dim i, j As Integer
         Dim Val, ValMax As Single
 
+        ' A sender with no buffer ready sends Nothing; the next Read asks again.
+        If buffer Is Nothing Then Exit Sub
         ValMax = 0
         ' Turns the per-channel arrays into interleaved frames, channel by channel within each
         ' frame.

@@ -350,9 +350,12 @@ Public Class Library
         ' FileMode.Create replaces any existing file, so the whole library is rewritten on every
         ' change.
         Dim stream As FileStream = New FileStream(_saveLocation, FileMode.Create)
-        Dim m_Serializer As XmlSerializer = New XmlSerializer(GetType(LibraryGroups))
-        m_Serializer.Serialize(stream, _groups)
-        stream.Close()
+        Try
+            Dim m_Serializer As XmlSerializer = New XmlSerializer(GetType(LibraryGroups))
+            m_Serializer.Serialize(stream, _groups)
+        Finally
+            stream.Close()
+        End Try
     End Sub
 
     Public Sub Read()
@@ -373,8 +376,11 @@ Public Class Library
             Dim m_Serializer As XmlSerializer = New XmlSerializer(GetType(LibraryGroups))
             _groups = CType(m_Serializer.Deserialize(stream), LibraryGroups)
         Catch ex As Exception
-            ' On a read error the groups already in memory are kept.
+            ' On a read error the groups already in memory are kept, and the save location is
+            ' cleared so that a later Save cannot overwrite the file that could not be read.
             MessageBox.ShowBox(ex.Message, MessageBoxButtons.OK)
+            If stream IsNot Nothing Then stream.Close()
+            _saveLocation = ""
             Exit Sub
         End Try
         stream.Close()

@@ -223,8 +223,8 @@ Public Class ReverbFilter3
             sum += (_val(i) - TLFilt(i)) * _valWt(i)
         Next
         ' Constant dB offset applied to the whole filter, taken from the weighted difference
-        ' between target and filter response.
-        sum = sum * _wtMult / _npts
+        ' between target and filter response; _wtMult already divides by the total weight.
+        sum = sum * _wtMult
 
         ' Don't want a filter the goes above 0dB so modify if necessary
         If sum > -maxVal - 0.01 Then sum = -maxVal - 0.01
@@ -291,7 +291,7 @@ Public Class ReverbFilter3
             If thisVal > maxVal Then maxVal = thisVal
         Next
 
-        Return 10 * Math.Log(maxVal)
+        Return 10 * Math.Log10(maxVal)
 
     End Function
 

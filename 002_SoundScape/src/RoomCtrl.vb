@@ -390,6 +390,7 @@ Public Class RoomCtrl
             _room.Dirty = True
 
         End If
+        Frm.Dispose()
 
     End Sub
 

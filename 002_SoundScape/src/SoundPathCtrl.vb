@@ -146,6 +146,7 @@ Public Class SoundPathCtrl
     Private Sub Remove(ByVal sender As Object, ByVal e As System.EventArgs)
         ' ShowBox returns the caption of the button pressed.
         If MessageBox.ShowBox("Remove this sound path from the project?", MessageBoxButtons.YesNo) = "Yes" Then
+            _deleted = True
             _pathDeletedDelegate.Invoke(Me)
         End If
     End Sub

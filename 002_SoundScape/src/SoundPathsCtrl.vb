@@ -128,6 +128,7 @@ Public Class SoundPathsCtrl
             tmp.ResetRoomLevelDelegate = AddressOf ResetRoomLevelHandler
             panPaths.Controls.Add(tmp)
         End If
+        frm.Dispose()
         PositionControls()
         If _pathsChanged IsNot Nothing Then _pathsChanged.Invoke(Me)
         If _pathsChanged2 IsNot Nothing Then _pathsChanged2.Invoke(Me)

@@ -404,7 +404,7 @@ End Class
 
     Public Function Clone() As PathHandles
         Dim clonedPaths As New PathHandles
-        clonedPaths.Handles = _handles
+        clonedPaths.Handles = CType(_handles.Clone, ArrayList)
 
         Return clonedPaths
     End Function

@@ -7,6 +7,7 @@ Partial Class SoundSourceCtrl
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing Then _penRect.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

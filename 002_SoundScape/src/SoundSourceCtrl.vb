@@ -176,12 +176,14 @@ Public Class SoundSourceCtrl
             lblLevel.Text = _source.LevelText
             _sourceChangedDelegate(Me)
         End If
+        dlg.Dispose()
     End Sub
     Private Sub Remove(ByVal sender As Object, ByVal e As EventArgs)
         Dim Yes As String = SoundScape.MessageBox.ShowBox("Remove this sound source from the project?", System.Windows.Forms.MessageBoxButtons.YesNo)
         ' ShowBox returns the chosen button's text, so only "Yes" removes the source.
         If Yes = "Yes" Then
             'Only do this if Yes (ie delete without further prompt)
+            _deleted = True
             _sourceDeletedDelegate(Me)
         End If
     End Sub

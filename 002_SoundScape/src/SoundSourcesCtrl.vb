@@ -118,6 +118,7 @@ Public Class SoundSourcesCtrl
             SSC.PlayAloneDelegate = AddressOf PlayAloneInvoke
             panSources.Controls.Add(SSC)
         End If
+        DlgSource.Dispose()
         PositionControls()
         If _sourcesChanged IsNot Nothing Then _sourcesChanged(Me)
         _sources.Dirty = True

@@ -150,7 +150,7 @@ Public Class SourceConnectionsCtrl
         Dim SSC As SoundSourceCtrl
         Dim NConns(_SPNConns.Length - 1) As Integer
         Dim Y1, SSY1, SSY2, PY, SSY1A As Single
-        Dim PYMin As Single = _SP.panPaths.Top
+        Dim PYMin As Single = _SP.Top + _SP.panPaths.Top
         Dim PYMax As Single = PYMin + _SP.panPaths.Height
         For n1 As Integer = 0 To 1
             SSY1 = _SS(n1).Top + _SS(n1).panSources.Top
@@ -211,18 +211,18 @@ Public Class SourceConnectionsCtrl
             ' With both ends hidden, the point list stays empty, so nothing is drawn and the line
             ' cannot be hit.
             If y2 < y2min Or y2 > y2max Then Exit Sub
-            If y1 >= y2min And y1 <= y2max Then
+            If y1 >= y1min And y1 <= y1max Then
                 ThisLinePts.Add(New PointF(X1, y1))
                 ThisLinePts.Add(New PointF(X1 + X2Max, y2))
                 ThisLinePts.Add(New PointF(CSng(Me.Width), y2))
-            ElseIf y1 < y2min Then
-                X1A = X1 + X2Max * (y2min - y1) / (y2 - y1)
-                ThisLinePts.Add(New PointF(X1A, CSng(y2min)))
+            ElseIf y1 < y1min Then
+                X1A = X1 + X2Max * (y1min - y1) / (y2 - y1)
+                ThisLinePts.Add(New PointF(X1A, CSng(y1min)))
                 ThisLinePts.Add(New PointF(X1 + X2Max, y2))
                 ThisLinePts.Add(New PointF(CSng(Me.Width), y2))
             Else
-                X1A = X1 + X2Max * (y1 - y2max) / (y1 - y2)
-                ThisLinePts.Add(New PointF(X1A, CSng(y2max)))
+                X1A = X1 + X2Max * (y1 - y1max) / (y1 - y2)
+                ThisLinePts.Add(New PointF(X1A, CSng(y1max)))
                 ThisLinePts.Add(New PointF(X1 + X2Max, y2))
                 ThisLinePts.Add(New PointF(CSng(Me.Width), y2))
             End If

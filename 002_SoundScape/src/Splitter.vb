@@ -210,6 +210,7 @@ Public Class Splitter
         Dim z As Single
 
         BuffPeak = 0
+        If buffer Is Nothing Then Exit Function
 
         For chan = 0 To buffer.Length - 1
             For s = 0 To buffer(chan).Length - 1

@@ -68,7 +68,7 @@ Public Class StereoReverberator
     Public ReadOnly Property Channels() As Short Implements IAudioSender.Channels
         Get
             If _sender Is Nothing Then Exit Property
-            Return _sender.Channels
+            Return _nReverberators
         End Get
     End Property
     Public ReadOnly Property Rate() As Integer Implements IAudioSender.Rate
@@ -84,8 +84,8 @@ Public Class StereoReverberator
         Dim BuffOut(_nReverberators - 1)() As Single
         ' The mix is built in place in the incoming channel-0 array, not in a copy.
         Dim DualMono() As Single = Buffer(0)
-        ' Channels reads from the sender, and every channel is assumed to be as long as channel 0.
-        For Chan As Integer = 1 To Channels - 1
+        ' Every input channel is assumed to be as long as channel 0.
+        For Chan As Integer = 1 To Buffer.Length - 1
             F = Buffer(Chan)
             For I As Integer = 0 To DualMono.Length - 1
                 DualMono(I) += F(I)

@@ -54,12 +54,14 @@ Public Class WAVSource
             If Not allowed Then
                 MessageBox.ShowBox("WAV file is " & Str(_bitsPerSample) & " bits, which is not an allowed value", MessageBoxButtons.OK)
                 _reader.Dispose()
+                _reader = Nothing
                 Exit Sub
             End If
 
             If _reader.SamplingFrequency <> Settings.StdRate Then
                 MessageBox.ShowBox("WAV file frequency is not" & Str(Settings.StdRate) & " samples per second", MessageBoxButtons.OK)
                 _reader.Dispose()
+                _reader = Nothing
                 Exit Sub
             End If
 
@@ -74,11 +76,13 @@ Public Class WAVSource
                             Str(Settings.StdChannels), MessageBoxButtons.OK)
                 End Select
                 _reader.Dispose()
+                _reader = Nothing
                 Exit Sub
             End If
 
             ' MaxQ buffers are primed so the first pulls are answered at once.
             For i = 0 To Settings.MaxQ - 1
+                If _eof Then Exit For
                 QueueNextBuffer()
             Next
 
@@ -87,6 +91,7 @@ Public Class WAVSource
             MessageBox.ShowBox(ex.Message, MessageBoxButtons.OK)
             If _reader IsNot Nothing Then
                 _reader.Dispose()
+                _reader = Nothing
             End If
         End Try
 
@@ -160,8 +165,9 @@ Public Class WAVSource
 
         Try
             _reader = New WaveStreamReader(_fileName)
+            _eof = False
             QueueNextBuffer()
-            QueueNextBuffer()
+            If Not _eof Then QueueNextBuffer()
 
             _finishedPlaying = False
 
@@ -259,7 +265,7 @@ Public Class WAVSource
                     _eof = True
                 End Try
                 BytesLeft = NumBytes - BytesRead
-                While BytesLeft > 0
+                While BytesLeft > 0 And Not _eof
                     ReDim newb(BytesLeft - 1)
                     newBytes = _reader.Read(newb, BytesLeft)
                     For s = 0 To newBytes - 1

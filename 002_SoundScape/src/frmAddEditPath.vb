@@ -134,7 +134,7 @@ Public Class frmAddEditPath
      Handles txtDistance.TextChanged
         ' Text that is not numeric leaves the last valid distance in place, but the default name
         ' is still rebuilt from the raw text.
-        If IsNumeric(txtDistance.Text) Then _path.Distance = CSng(Val(txtDistance.Text))
+        If IsNumeric(txtDistance.Text) Then _path.Distance = CSng(txtDistance.Text)
         ' Any distance edit replaces a name the user typed with the default name.
         txtDisplayName.Text = DefDisplayName()
     End Sub
@@ -146,11 +146,11 @@ Public Class frmAddEditPath
 
     Private Sub txtHeight_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
      Handles txtHeight.TextChanged
-        If IsNumeric(txtHeight.Text) Then _path.Height = CSng(Val(txtHeight.Text))
+        If IsNumeric(txtHeight.Text) Then _path.Height = CSng(txtHeight.Text)
     End Sub
     Private Sub txtLength_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
      Handles txtLength.TextChanged
-        If IsNumeric(txtLength.Text) Then _path.Length = CSng(Val(txtLength.Text))
+        If IsNumeric(txtLength.Text) Then _path.Length = CSng(txtLength.Text)
     End Sub
 
     Private Sub LibrarySelector_SelectionChanged() Handles LibrarySelector.SelectionChanged
@@ -158,10 +158,10 @@ Public Class frmAddEditPath
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        'Check validity of user input
-        If Not CheckNumber(txtDistance, "Distance") Then Return
-        If Not CheckNumber(txtHeight, "Height") Then Return
-        If Not CheckNumber(txtLength, "Length") Then Return
+        'Check validity of the user input that the path type shows
+        If _path.PathType <> PathType.DiffuseInRoom AndAlso Not CheckNumber(txtDistance, "Distance") Then Return
+        If _path.PathType = PathType.Partition AndAlso Not CheckNumber(txtHeight, "Height") Then Return
+        If _path.PathType = PathType.Partition AndAlso Not CheckNumber(txtLength, "Length") Then Return
 
         DialogResult = Windows.Forms.DialogResult.OK
         ' The form is hidden, not closed, so the caller can still read Path afterwards.
@@ -175,7 +175,7 @@ Public Class frmAddEditPath
             Msg = "Invalid " & Name & " specified"
             MessageBox.ShowBox(Msg, MessageBoxButtons.OK)
             Return False
-        ElseIf Val(TBox.Text) <= 0 Then
+        ElseIf CSng(TBox.Text) <= 0 Then
             Msg = "Invalid " & Name & " specified"
             MessageBox.ShowBox(Msg, MessageBoxButtons.OK)
             Return False

@@ -117,7 +117,7 @@ Public Class frmAddEditSource
     Private Sub txtSPL_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSPL.TextChanged
         ' Non-numeric text leaves SPLA at its last numeric value; OK then refuses to close.
         If IsNumeric(txtSPL.Text) Then
-            _source.SPLA = Val(txtSPL.Text)
+            _source.SPLA = CSng(txtSPL.Text)
         End If
     End Sub
 

@@ -112,7 +112,7 @@ Public Class frmCalcReverb
 
     Public Sub SetVolume(ByVal RoomVolume As Single)
         _rs.RoomVolume = RoomVolume
-        txtRoomVolume.Text = Trim(Str(RoomVolume))
+        txtRoomVolume.Text = CStr(RoomVolume)
     End Sub
 
     Private Sub cmdAddSurface_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddSurface.Click
@@ -134,10 +134,11 @@ Public Class frmCalcReverb
         Dim iRow As Integer
         Dim rs As RoomSurface
 
-        ' The grid row index is used as the index into _rs, which holds only while the table
-        ' rows are in the order ShowData added them.
+        ' The grid row index is taken through the table's view, which a header click may have
+        ' sorted, to the table row, which ShowData added in the order of _rs.
         iRow = grdCalc.CurrentRowIndex
         If iRow < 0 Then Exit Sub
+        iRow = _dt.Rows.IndexOf(_dt.DefaultView(iRow).Row)
         frmEdit = New frmNewRoomSurface(_rs.Item(iRow))
 
         frmEdit.Top = Me.Top + cmdAddSurface.Top + 30
@@ -160,6 +161,7 @@ Public Class frmCalcReverb
 
         i = grdCalc.CurrentRowIndex
         If i < 0 Then Exit Sub
+        i = _dt.Rows.IndexOf(_dt.DefaultView(i).Row)
         _rs.RemoveAt(i)
         Me.ShowData()
     End Sub
@@ -172,9 +174,9 @@ Public Class frmCalcReverb
         ' stay in effect.
         If sVal = "" Then Exit Sub
         If Not IsNumeric(sVal) Then Exit Sub
-        If Val(sVal) <= 0 Then Exit Sub
+        If CSng(sVal) <= 0 Then Exit Sub
 
-        _rs.RoomVolume = Val(sVal)
+        _rs.RoomVolume = CSng(sVal)
         specRT.Spectrum = _rs.RT()
     End Sub
 
@@ -196,7 +198,7 @@ Public Class frmCalcReverb
             MessageBox.ShowBox("Incorrect room volume", MessageBoxButtons.OK)
             Exit Sub
         End If
-        If Val(sVal) <= 0 Then
+        If CSng(sVal) <= 0 Then
             MessageBox.ShowBox("Incorrect room volume", MessageBoxButtons.OK)
             Exit Sub
         End If

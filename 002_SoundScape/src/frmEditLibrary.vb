@@ -82,6 +82,9 @@ Public Class frmEditLibrary
         Dim pd As LibraryGroup
         Dim poi As LibraryItem
 
+        ' Clearing the sections list leaves none selected; the remembered name is kept for
+        ' RefreshLists to select again.
+        If lstSections.SelectedIndex = -1 Then lstItems.Items.Clear() : Exit Sub
         _currentGroupName = CType(lstSections.SelectedItem, String)
         lblItems.Text = "Items in '" & _currentGroupName & "'"
 
@@ -173,6 +176,7 @@ Public Class frmEditLibrary
                         MessageBox.ShowBox("File " & frmAdd.txtAudioFile.Text & " does not exist", _
                          MessageBoxButtons.OK)
                         ' Returning here means no item is added for a missing file.
+                        frmAdd.Dispose()
                         Exit Sub
                     End If
 

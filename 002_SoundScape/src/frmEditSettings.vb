@@ -151,13 +151,13 @@ Public Class frmEditSettings
             MsgBox("Invalid peak level value")
             Exit Sub
         End If
-        fFSD = CSng(Val(txtFSD.Text))
+        fFSD = CSng(txtFSD.Text)
 
         If IsNumeric(txtLevelCal.Text) = False Then
             MsgBox("Invalid calibration level value")
             Exit Sub
         End If
-        fLevelCal = CSng(Val(txtLevelCal.Text))
+        fLevelCal = CSng(txtLevelCal.Text)
 
         ' The peak must sit at least 10 dB above the calibration level. For example, a peak of 100
         ' with a calibration level of 95 gives 5 and is refused, while 100 with 90 is accepted.

@@ -28,9 +28,8 @@ Public Class frmNewRoomSurface
         Else
             Me.Text = "Edit Room Surface:"
             txtSurfaceName.Text = CurrentSurface.Name
-            ' Str writes a leading space for non-negative numbers and always uses a '.' decimal
-            ' point, which Val reads back the same way.
-            txtSurfaceArea.Text = Trim(Str(CurrentSurface.Area))
+            ' CStr writes the area in the decimal form of the culture, which CSng reads back.
+            txtSurfaceArea.Text = CStr(CurrentSurface.Area)
             'specify current material properties
             LibrarySelector.SetUp( _
                 WFLibrary, _
@@ -59,7 +58,7 @@ Public Class frmNewRoomSurface
             Exit Sub
         End If
 
-        If Val(txtSurfaceArea.Text) <= 0 Then
+        If CSng(txtSurfaceArea.Text) <= 0 Then
             MessageBox.ShowBox("Incorrect surface area", MessageBoxButtons.OK)
             Exit Sub
         End If
@@ -74,7 +73,7 @@ Public Class frmNewRoomSurface
         If IsNumeric(txtSurfaceArea.Text) = True Then
             RoomSurface = New RoomSurface( _
                 txtSurfaceName.Text, _
-                Val(txtSurfaceArea.Text), _
+                CSng(txtSurfaceArea.Text), _
                 LibrarySelector.SelectedItem)
         Else
             RoomSurface = Nothing

@@ -107,7 +107,8 @@ Public Class frmSoundScape
     End Sub
 
     ''' <summary>
-    ''' Returns False only when the user picks Cancel. "No" discards the changes and returns True.
+    ''' Returns False when the user picks Cancel, or picks Yes and the project is not saved. "No"
+    ''' discards the changes and returns True.
     ''' </summary>
     Private Function SaveIfDirty() As Boolean
 
@@ -115,6 +116,7 @@ Public Class frmSoundScape
             Dim Ans As String = MessageBox.ShowBox("Save changes to current project before closing?", MessageBoxButtons.YesNoCancel)
             If Ans = "Cancel" Then Return False
             If Ans = "Yes" Then SaveProject(False)
+            If Ans = "Yes" And _curProj.Dirty Then Return False
         End If
         Return True
 
@@ -189,7 +191,10 @@ Public Class frmSoundScape
             Dim Serializer As XmlSerializer = New XmlSerializer(GetType(Project))
             Serializer.Serialize(FileStream, _curProj)
         Catch ex As Exception
+            ' The project stays marked as changed, so it is offered for saving again.
             MessageBox.ShowBox(ex.ToString, MessageBoxButtons.OK)
+            FileStream.Close()
+            Exit Sub
         End Try
 
         FileStream.Close()
@@ -602,7 +607,7 @@ Public Class frmSoundScape
     ''' </summary>
     Private Function StripQuotes(ByVal z As String) As String
         If Mid(z, 1, 1) = """" Then z = Mid(z, 2, Len(z) - 1)
-        If Mid(z, Len(z), 1) = """" Then z = Mid(z, 1, Len(z) - 1)
+        If Strings.Right(z, 1) = """" Then z = Mid(z, 1, Len(z) - 1)
         Return z
     End Function
 
