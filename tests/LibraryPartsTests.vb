@@ -16,6 +16,46 @@ Public Class SpectrumTests
         Assert.Equal(1000.0F, freqs(best))
         ' A sine of amplitude 1 has a mean square of 0.5, -3 dB.
         Assert.InRange(spec(1000).Level, -5.0F, -1.0F)
+        Assert.InRange(fft.Spectrum(Sine(1000, 1, 65536))(1000).Level, -5.0F, -1.0F)
+    End Sub
+
+    <Fact>
+    Public Sub LinearAverageOfAFlatPowerSpectrumIsTheSameInEveryBand()
+        ' 2048 bins of 20 dB at 44100 Hz are 10.77 Hz apart: 20 dB per bin over 10.77 Hz.
+        Dim spec As CPBSpectrum = New FFTAnalyser(44100, 100, 5000).DoThirdOct(Enumerable.Repeat(100.0, 2048).ToArray(), FFTAnalyser.SpecAveraging.LinAv)
+        For Each f As Single In spec.Frequencies
+            Assert.InRange(spec(f).Level, 20 / (44100 / 4096) - 0.01, 20 / (44100 / 4096) + 0.01)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SpectrumBoxesFollowAnUndoToOtherBandsAndKeepAShownLevelOnLeaving()
+        Using ctl As New SpecControl
+            ctl.Spectrum = New CPBSpectrum(SpecBandwidth.Octave, 125, 4000)
+            ctl.UndoChange()
+            Assert.Equal(2 * ctl.Spectrum.NBands, ctl.Controls.Count)
+        End Using
+        Dim leave As Reflection.MethodInfo = GetType(SpecValueControl).GetMethod("txtValue_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim changes As Integer = 0
+        Using box As New SpecValueControl(1000)
+            box.ValueChangedDelegate = Sub(sender) changes += 1
+            box.Value = New SpecValue(0, SpecStatus.Status_OK)
+            box.DecimalPts = 0
+            leave.Invoke(box, {Nothing, EventArgs.Empty})
+            Assert.Equal(SpecStatus.Status_OK, box.Value.Status)
+            ' Where the decimal sign is a comma, 12.5 shows as "12,5" and reads back the same.
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                box.DecimalPts = 1
+                box.Value = New SpecValue(12.5F, SpecStatus.Status_OK)
+                leave.Invoke(box, {Nothing, EventArgs.Empty})
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(12.5F, box.Value.Level)
+            Assert.Equal(0, changes)
+        End Using
     End Sub
 
     <Fact>

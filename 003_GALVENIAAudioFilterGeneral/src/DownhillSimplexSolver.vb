@@ -265,7 +265,7 @@ Public Class DownhillSimplexSolver
 
         a = 3.0 * Y1 - 8.0 * Y2 + 6.0 * Y3 - Y4
         b = Y1 - 2.0 * Y3 + Y4
-        c = -Y1 * 0.5 + Y2 * 8.0 / 3.0 - 2.0 * Y3 + Y4 / 6.0
+        c = -Y1 * 0.5 + Y2 * 8.0 / 3.0 - 2.0 * Y3 - Y4 / 6.0
 
         det = b * b - 4.0 * a * c
         If det <= 0 Then Return False

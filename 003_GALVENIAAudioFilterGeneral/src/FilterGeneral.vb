@@ -136,7 +136,7 @@ Public Class IIRFilterFromTL
         For i = 0 To _order - 1
             Num(i) = MinCoeffs(i)
             If i = 0 Then
-                Den(i) = 0
+                Den(i) = 1
             Else
                 Den(i) = MinCoeffs(_order + i - 1)
             End If

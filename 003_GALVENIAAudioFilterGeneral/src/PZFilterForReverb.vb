@@ -230,9 +230,10 @@ Public Class PZFilterForReverb
             If Params(k + 1) < 0 Or Params(k + 1) >= Math.PI Then Return 99999
         Next
 
-        Dim fStep As Double = Math.PI / (500.0# * _sampleRate)
+        Dim fStep As Double = _sampleRate / (2.0# * 500.0#)
         For AF = 0 To 500
-            ' A loss of zero dB or less at any checked frequency rejects the point.
+            ' A loss of zero dB or less at any of 501 frequencies from 0 Hz to half the rate
+            ' rejects the point.
             If TLAtF(Params, AF * fStep) <= 0 Then Return 99999
         Next
 

@@ -416,6 +416,7 @@ End Enum
         Res.Fstband = _fstBand
         Res.Lstband = _lstBand
         Res.AllLevels = _levels
+        Res.Description = _description
         Clone = Res
     End Function
 

@@ -126,7 +126,7 @@ Public Class FFTAnalyser
         Dim n As Integer = Buffer.Length
         ' Power is scaled by 2/n² per bin, e.g. about 1.9e-6 for n = 1024. This is reset on every
         ' call.
-        _scaleFac = 2 / (n * n)
+        _scaleFac = 2 / (CDbl(n) * n)
         Dim tran As New Lomont.LomontFFT
         Dim temp(2 * n - 1) As Double
         Dim i As Integer
@@ -261,14 +261,14 @@ Public Class FFTAnalyser
                         temp.SetLevel(CSng(10 * Log10(dummyDbl)), dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
                 Case SpecAveraging.LinAv
-                    dummyDbl = CSng(dummyDbl + PowerSpec(dummyLng) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
+                    dummyDbl = CSng(dummyDbl + 10 * Log10(PowerSpec(dummyLng)) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
                     If dummyDbl <= 0 Then
                         temp.SetLevel(-999, dummySngArray(dummy))
                     Else
                         temp.SetLevel(dummyDbl / (dummyAlt - dummyDbl2), dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
                 Case SpecAveraging.LinAdd
-                    dummyDbl = CSng(dummyDbl + PowerSpec(dummyLng) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
+                    dummyDbl = CSng(dummyDbl + 10 * Log10(PowerSpec(dummyLng)) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
                     If dummyDbl <= 0 Then
                         temp.SetLevel(-999, dummySngArray(dummy))
                     Else

@@ -47,7 +47,11 @@ Public Class SpecControl
         Dim lab(n - 1) As Windows.Forms.Label
         Dim sp(n - 1) As SpecValueControl
 
-        'delete all controls present in the control
+        'delete all controls present in the control, with the labels' own fonts
+        Do While Me.Controls.Count > 0
+            If TypeOf Me.Controls(0) Is Windows.Forms.Label Then Me.Controls(0).Font.Dispose()
+            Me.Controls(0).Dispose()
+        Loop
         Me.Controls.Clear()
 
         'set up the new boxes
@@ -207,7 +211,12 @@ Public Class SpecControl
         Dim s As CPBSpectrum = _s.Clone
         _s = _sUndo.Clone
         _sUndo = s
-        ResetBoxes()
+        ' The boxes are rebuilt when the restored spectrum has other bands than those shown.
+        If _s.Bandwidth = s.Bandwidth And _s.NBands = s.NBands AndAlso _s.Frequencies(0) = s.Frequencies(0) Then
+            ResetBoxes()
+        Else
+            SetBoxes()
+        End If
     End Sub
 
 #End Region

@@ -45,7 +45,7 @@ Public Class SpecValueControl
     End Property
 
     ''' <summary>
-    ''' Builds the format string: 0 gives "#" and 2 gives "#.00". It then calls Redraw, which reads
+    ''' Builds the format string: 0 gives "0", so a zero level still shows, and 2 gives "#.00". It then calls Redraw, which reads
     ''' the current Value, so Value must be set first.
     ''' </summary>
     Public Property DecimalPts() As Integer
@@ -55,7 +55,7 @@ Public Class SpecValueControl
         Set(ByVal Value As Integer)
             _decimals = Value
             _fmt = "#"
-            If _decimals > 0 Then _fmt = _fmt & ".0"
+            If _decimals > 0 Then _fmt = _fmt & ".0" Else _fmt = "0"
             For c As Integer = 2 To _decimals
                 _fmt = _fmt & "0"
             Next
@@ -127,7 +127,7 @@ Public Class SpecValueControl
         Dim nv As New SpecValue()
         If IsNumeric(txtValue.Text) Then
             nv.Status = SpecStatus.Status_OK
-            nv.Level = Val(txtValue.Text)
+            nv.Level = CSng(txtValue.Text)
         End If
         ' The callback runs only on a real change. Clearing a box that held a default missing
         ' value leaves status and -999 equal, so nothing fires.
