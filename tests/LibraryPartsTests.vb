@@ -167,4 +167,41 @@ Public Class GraphicsTests
             Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(50, 80).ToArgb())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub HighlightsKeepTheirColourAndAWhiteFillSurvivesXml()
+        Dim t As New Template(0, 0, 0, 0)
+        t.SetScaleX(0, 100)
+        t.SetScaleY(0, 100)
+        t.SizeTemplate(100, 100)
+        Dim info As New DrawInfoPoint With {.Shape = New PointShape("Square"), .Size = 6, .FillColor = Color.Red, .OutlineColor = Color.Red, .HLColor = Color.Blue, .Transparency = 255}
+        Dim text As New DrawInfoText With {.ColourHL = Color.Blue}
+        Using bmp As New Bitmap(100, 100), g As Graphics = Graphics.FromImage(bmp)
+            GraphicsFns.DrawPoint(t, g, info, 50, 50, New DrawModeClass(DrawModeType.Highlighted))
+            Assert.Equal(Color.Blue.ToArgb(), bmp.GetPixel(50, 50).ToArgb())
+            GraphicsFns.DrawText(t, g, text, 10, 10, "A", New DrawModeClass(DrawModeType.Highlighted))
+            Assert.Equal(Color.Black.ToArgb(), text.Colour.Color.ToArgb())
+        End Using
+
+        info.Transparency = 0
+        info.FillColor = Color.White
+        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(DrawInfoPoint))
+        Dim stream As New IO.MemoryStream
+        serializer.Serialize(stream, info)
+        stream.Position = 0
+        Assert.Equal(Color.White.ToArgb(), CType(serializer.Deserialize(stream), DrawInfoPoint).FillColor.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub ANewScaleAndAKeptRatioPlacePointsAtOnce()
+        Dim t As New Template(0, 0, 0, 0)
+        t.SetScaleX(0, 100)
+        t.SetScaleY(0, 100)
+        t.SizeTemplate(200, 100)
+        t.Scale = New Bounds With {.XLeft = 0, .XRight = 200, .YLow = 0, .YHigh = 100}
+        Assert.Equal(200.0F, t.XToPixel(200), 1)
+        t.Scale = New Bounds With {.XLeft = 0, .XRight = 100, .YLow = 0, .YHigh = 100}
+        t.MaintainRatio = True
+        Assert.Equal(t.XToPixel(100) - t.XToPixel(0), t.YToPixel(0) - t.YToPixel(100), 1)
+    End Sub
 End Class

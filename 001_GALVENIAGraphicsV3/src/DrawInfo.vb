@@ -131,10 +131,14 @@ Public Class DrawInfoLine
         ' 110.
         If Not Highlight Then
             ' draw line, do not highlight
-            G.DrawLine(New System.Drawing.Pen(c, _width), x - 50, y, x + 50, y)
+            Using P As New System.Drawing.Pen(c, _width)
+                G.DrawLine(P, x - 50, y, x + 50, y)
+            End Using
         Else
             ' draw line, with highlight
-            G.DrawLine(New System.Drawing.Pen(h, _width), x - 50, y, x + 50, y)
+            Using P As New System.Drawing.Pen(h, _width)
+                G.DrawLine(P, x - 50, y, x + 50, y)
+            End Using
         End If
         If _points.Shape.Name <> "None" Then
             _points.Draw(G, x, y, Highlight)

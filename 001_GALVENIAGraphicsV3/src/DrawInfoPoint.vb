@@ -70,22 +70,22 @@ Public Class DrawInfoPoint
         End Set
     End Property
     ''' <summary>
-    ''' Clears the brush; FillColor then returns Color.Empty and FillColorArgb returns -1.
+    ''' Clears the brush; FillColor then returns Color.Empty and FillColorArgb returns 0.
     ''' </summary>
     Public Function SetNoFill()
         _fill = Nothing
     End Function
     ''' <summary>
-    ''' -1 means no fill both ways: the getter returns it when the brush is Nothing, and the setter
-    ''' clears the brush when given it.
+    ''' 0, fully transparent black, means no fill both ways: the getter returns it when the brush is
+    ''' Nothing, and the setter clears the brush when given it. Opaque white is -1, a fill.
     ''' </summary>
     Public Property FillColorArgb() As Integer
         Get
-            If _fill Is Nothing Then Return -1
+            If _fill Is Nothing Then Return 0
             Return _fill.Color.ToArgb
         End Get
         Set(ByVal Value As Integer)
-            If Value = -1 Then
+            If Value = 0 Then
                 _fill = Nothing
             Else
                 _fill = New SolidBrush(Color.FromArgb(Value))

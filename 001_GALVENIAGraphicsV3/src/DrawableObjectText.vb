@@ -65,11 +65,13 @@ Public Class DrawableObjectText
         End Set
     End Property
     Public Sub Draw(ByVal T As Template, ByVal G As Graphics) Implements DrawableObject.Draw
-        ' IIf evaluates both branches, so a highlight brush is created on every call. Only
-        ' highlighted text uses it; otherwise the shared Info.Colour brush is used. The text's
-        ' top-left corner is placed at the point.
-        G.DrawString(pText, Info.Font.Font, IIf(pDrawMode.Type = DrawModeType.Highlighted, New SolidBrush(Info.ColourHL), Info.Colour), _
+        ' IIf evaluates both branches, so a highlight brush is created on every call and disposed
+        ' after it. Only highlighted text uses it; otherwise the shared Info.Colour brush is used.
+        ' The text's top-left corner is placed at the point.
+        Dim HL As New SolidBrush(Info.ColourHL)
+        G.DrawString(pText, Info.Font.Font, IIf(pDrawMode.Type = DrawModeType.Highlighted, HL, Info.Colour), _
             T.XToPixel(px), T.YToPixel(py))
+        HL.Dispose()
     End Sub
     ''' <summary>
     ''' Labels report no range of their own.

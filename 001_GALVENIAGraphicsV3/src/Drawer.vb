@@ -332,7 +332,9 @@ Public Class Drawer
             DrwLine = pDwg.DrwObject(pCurrentLine)
             ' Moves the end to the cursor and then redraws the whole drawing.
             DrwLine.LastPoint(New System.Drawing.PointF(pTem.XToUser(e.X), pTem.YToUser(e.Y)))
-            pDwg.Draw(pPic.CreateGraphics)
+            Dim G As Graphics = pPic.CreateGraphics
+            pDwg.Draw(G)
+            G.Dispose()
             pPic.Invalidate()
 
         End If
@@ -363,7 +365,9 @@ Public Class Drawer
     Private Sub Cancelled _
         (ByVal sender As Object, _
         ByVal e As System.EventArgs)
-        ' Reset runs before the event, so a DrawCancelled handler may start a new draw.
+        ' The cancelled shape is taken out of its layer. Reset runs before the event, so a
+        ' DrawCancelled handler may start a new draw.
+        If pCurrentLine IsNot Nothing Then pDwg(pCurrentLine.LayerNo).Remove(pCurrentLine.DrwObjectNo)
         Reset()
         RaiseEvent DrawCancelled()
     End Sub

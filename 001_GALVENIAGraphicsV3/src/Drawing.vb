@@ -165,9 +165,9 @@ Public Class Drawing
     End Property
 
     ''' <summary>
-    ''' Starts from the cached image of the highest clean layer and redraws only the layers
-    ''' above it. With Dirty = False, True, False, True, j is 2, so layer 2's image is drawn and
-    ''' only layer 3 is redrawn, even though layer 1 changed.
+    ''' Starts from the cached image of the highest layer that has only clean layers below it, and
+    ''' redraws the layers above it. With Dirty = False, True, False, True, j is 0, so layer 0's
+    ''' image is drawn and layers 1 to 3 are redrawn.
     ''' </summary>
     Public Function Draw(ByVal G As System.Drawing.Graphics)
         Dim i As Integer, j As Integer = -1
@@ -181,7 +181,8 @@ Public Class Drawing
             For i = 0 To List.Count - 1
                 ' Only layers with SaveImage set ever become clean, so only they can supply an
                 ' image.
-                If Not Layer(i).Dirty Then j = i
+                If Layer(i).Dirty Then Exit For
+                j = i
             Next i
         End If
         If j = -1 Then

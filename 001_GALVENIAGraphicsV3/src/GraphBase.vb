@@ -450,8 +450,7 @@ Public Class GraphBase
         '                           B Get Scale of Axis
 
         While V < A.Scale(T).Low
-            ' cnt counts skipped label positions so category text stays aligned with its label
-            ' slot.
+            ' cnt counts the label positions skipped below the axis range.
             cnt += 1
             V += A.TextSpacing * A.TicSpacing
         End While
@@ -464,8 +463,10 @@ Public Class GraphBase
                     Txt = Format(V, A.TextFormat)
 
                 Case GraphBase.LabelType.CATEGORY
-                    If cnt <= A.CategoryLabels.GetUpperBound(0) Then
-                        Txt = A.CategoryLabels(cnt)
+                    ' The label of the tick at V, counted from the first tick.
+                    Dim k As Integer = CInt((V - A.TicFirst) / A.TicSpacing)
+                    If k <= A.CategoryLabels.GetUpperBound(0) Then
+                        Txt = A.CategoryLabels(k)
                     Else
                         Txt = ""
                     End If
@@ -498,7 +499,7 @@ Public Class GraphBase
                     Loc.X = P.X - G.MeasureString(Txt, FitFont.Font).Width / 2 : Loc.Y = P.Y + T.Margin.YLow / 10
                 Case GraphBase.AxisType.HorHigh
                     P = T.TranPoint(V, T.Scale.YHigh) 'right of baseline
-                    Loc.X = P.X - G.MeasureString(Txt, FitFont.Font).Width / 2 : Loc.Y = P.Y - T.Margin.YHigh / 10
+                    Loc.X = P.X - G.MeasureString(Txt, FitFont.Font).Width / 2 : Loc.Y = P.Y - T.Margin.YHigh / 10 - G.MeasureString(Txt, FitFont.Font).Height
                 Case GraphBase.AxisType.VertLeft
                     P = T.TranPoint(T.Scale.XLeft, V) 'below baseline
                     ' Left labels end a tenth of the left margin before the boundary and are
@@ -506,7 +507,7 @@ Public Class GraphBase
                     Loc.X = P.X - G.MeasureString(Txt, FitFont.Font).Width - T.Margin.XLeft / 10 : Loc.Y = P.Y - G.MeasureString(Txt, FitFont.Font).Height / 2
                 Case GraphBase.AxisType.VertRight
                     P = T.TranPoint(T.Scale.XRight, V) 'above baseline
-                    Loc.X = P.X - G.MeasureString(Txt, FitFont.Font).Width + T.Margin.XRight / 10 : Loc.Y = P.Y - G.MeasureString(Txt, FitFont.Font).Height / 2
+                    Loc.X = P.X + T.Margin.XRight / 10 : Loc.Y = P.Y - G.MeasureString(Txt, FitFont.Font).Height / 2
             End Select
             G.DrawString(Txt, FitFont.Font, A.TextBrush, Loc)
 

@@ -98,8 +98,8 @@ Public Class GraphicsFns
             ' I.Transparency is used directly as the alpha value, so it must lie in 0..255, or
             ' Color.FromArgb throws.
             If I.Transparency > 0 Then
-                MyPen.Color = Color.FromArgb(I.Transparency, I.OutlineColor)
-                MyBrush.Color = Color.FromArgb(I.Transparency, I.FillColor)
+                MyPen.Color = Color.FromArgb(I.Transparency, MyPen.Color)
+                MyBrush.Color = Color.FromArgb(I.Transparency, MyBrush.Color)
             End If
             I.Shape.Draw(G, T.XToPixel(x), T.YToPixel(y), I.Size, MyPen, MyBrush)
             MyPen.Dispose()
@@ -386,11 +386,13 @@ Public Class GraphicsFns
     Public Shared Sub DrawText(ByVal T As Template, ByVal G As Graphics, ByVal I As DrawInfoText, ByVal x As Single, ByVal y As Single, ByVal Txt As String, ByVal DrawMode As DrawModeClass)
         Dim TempBrush As SolidBrush = I.Colour
 
+        ' A highlight gets a brush of its own, so I.Colour keeps its colour for later draws.
         If DrawMode.Type = DrawModeType.Highlighted Then
-            TempBrush.Color = I.ColourHL
+            TempBrush = New SolidBrush(I.ColourHL)
         End If
 
         G.DrawString(Txt, I.Font.Font, TempBrush, T.TranPoint(x, y))
+        If TempBrush IsNot I.Colour Then TempBrush.Dispose()
     End Sub
 
     Public Shared Function DrawRangeText(ByVal T As Template, ByVal G As Graphics, ByVal I As DrawInfoText, ByVal x As Single, ByVal y As Single, ByVal Txt As String) As Bounds

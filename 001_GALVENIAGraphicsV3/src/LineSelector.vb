@@ -87,8 +87,9 @@ Partial Public Class LineSelector
         Dim p As Point = BottomLeft(cmdColour)
         Dim dlg As New FancyColorDialog.ColorPaletteDialog(p.X, p.Y, False)
         dlg.ShowDialog()
-        If dlg.DialogResult = Windows.Forms.DialogResult.Cancel Then Return
+        If dlg.DialogResult = Windows.Forms.DialogResult.Cancel Then dlg.Dispose() : Return
         _infoLine.LineColor = dlg.SelColor
+        dlg.Dispose()
         Pic.Invalidate()
     End Sub
 
@@ -96,8 +97,9 @@ Partial Public Class LineSelector
         Dim p As Point = BottomLeft(cmdHLColour)
         Dim dlg As New FancyColorDialog.ColorPaletteDialog(p.X, p.Y, False)
         dlg.ShowDialog()
-        If dlg.DialogResult = Windows.Forms.DialogResult.Cancel Then Return
+        If dlg.DialogResult = Windows.Forms.DialogResult.Cancel Then dlg.Dispose() : Return
         _infoLine.HLColor = dlg.SelColor
+        dlg.Dispose()
         Pic.Invalidate()
     End Sub
 

@@ -8,7 +8,8 @@ Public Class PointSelector
 
     Private Sub PointSelector_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        _infoPoint = New DrawInfoPoint
+        ' A point the host assigned before Load is kept.
+        If _infoPoint Is Nothing Then _infoPoint = New DrawInfoPoint
 
         ' Changing the range can clamp Value and raise ValueChanged, which writes into _infoPoint.
         ' The default is saved first and restored before the control is synced.

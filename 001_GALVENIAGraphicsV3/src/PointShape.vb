@@ -41,7 +41,7 @@ Public Class clsAllPointShapes
 End Class
 <Serializable()> _
 Public Class PointShape
-    Private WithEvents P As PictureBox
+    <NonSerialized()> Private P As PictureBox
     Private pName As Object
     Private Ima As Image
     Public Sub New()
@@ -122,12 +122,16 @@ Public Class PointShape
     End Sub
     Public Function Image(ByVal Size As Single) As Image
         P = New PictureBox
+        AddHandler P.Paint, AddressOf P_Paint
         P.Height = Size * 2
         P.Width = Size * 2
-        P.Invalidate()
+        ' The box is never shown, so it is painted here, which sets Ima.
+        Using B As New Bitmap(P.Width, P.Height)
+            P.DrawToBitmap(B, P.ClientRectangle)
+        End Using
         Image = Ima
     End Function
-    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles P.Paint
+    Private Sub P_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         ' The shape size is half the box width. A 20-pixel box gets a shape of size 10 centred at
         ' (10, 10).
         Draw(e.Graphics, P.Width / 2, P.Height / 2, P.Width / 2, New Pen(Color.Black), Nothing)

@@ -95,6 +95,8 @@ Public Class Scaler
 		' It uses XCur and YCur from the last MouseMove.
 		If Not pMoveContinuous Then DoRescale(e.X, e.Y)
 		If pScaleMode = ScaleMode.Move Or pScaleMode = ScaleMode.Scale Then
+			' The move cursor was made for this press.
+			If pScaleMode = ScaleMode.Move Then pPic.Cursor.Dispose()
 			pScaleMode = ScaleMode.None
 			pPic.Cursor = Cursors.Default
 		End If

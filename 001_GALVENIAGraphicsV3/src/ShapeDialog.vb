@@ -21,8 +21,9 @@ Public Class ShapeDialog
 		Dim i As Integer
 		Dim sd As ShapeDrawer
 		Me.ShowInTaskbar = False
-		' Location is set after centering, so _loc wins.
+		' Location is set after centering, so _loc wins; a manual start keeps it when shown.
 		Me.CenterToScreen()
+		Me.StartPosition = FormStartPosition.Manual
 		Me.Location = _loc
 		' Controls(i) is the drawer just added, because the form holds no other controls.
 		For i = 0 To Shapes.AllPointShapes.Count - 1

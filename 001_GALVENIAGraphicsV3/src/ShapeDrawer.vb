@@ -6,7 +6,7 @@ Public Class ShapeDrawer
 	''' <summary>
 	''' pFill is Nothing until Fill is set, and Paint passes it on as is.
 	''' </summary>
-	Dim pFill As SolidBrush
+	Dim pFill As Brush
 	
 	Public Sub New(ByVal Shape As PointShape)
 		MyBase.New()

@@ -190,10 +190,10 @@ Public Class Template
             Return pMaintainRatio
         End Get
         Set(ByVal value As Boolean)
+            pMaintainRatio = value
             If value Then
                 ReScale()
             End If
-            pMaintainRatio = value
         End Set
     End Property
 
@@ -202,8 +202,8 @@ Public Class Template
             Return pScale
         End Get
         Set(ByVal value As Bounds)
-            ReScale()
             pScale = value
+            ReScale()
             pDirty = True
         End Set
     End Property ' Scale
