@@ -152,12 +152,18 @@ Public Class GraphicsTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub DrawPointsDrawsTheLastAndASinglePoint()
+    ''' <summary>A template with no margins showing 0 to 100 both ways, width pixels by 100.</summary>
+    Private Shared Function Square(ByVal width As Integer) As Template
         Dim t As New Template(0, 0, 0, 0)
         t.SetScaleX(0, 100)
         t.SetScaleY(0, 100)
-        t.SizeTemplate(100, 100)
+        t.SizeTemplate(width, 100)
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub DrawPointsDrawsTheLastAndASinglePoint()
+        Dim t As Template = Square(100)
         Dim info As New DrawInfoPoint With {.Shape = New PointShape("Square"), .Size = 6, .FillColor = Color.Red, .OutlineColor = Color.Red}
         Using bmp As New Bitmap(100, 100), g As Graphics = Graphics.FromImage(bmp)
             g.Clear(Color.White)
@@ -170,10 +176,7 @@ Public Class GraphicsTests
 
     <Fact>
     Public Sub HighlightsKeepTheirColourAndAWhiteFillSurvivesXml()
-        Dim t As New Template(0, 0, 0, 0)
-        t.SetScaleX(0, 100)
-        t.SetScaleY(0, 100)
-        t.SizeTemplate(100, 100)
+        Dim t As Template = Square(100)
         Dim info As New DrawInfoPoint With {.Shape = New PointShape("Square"), .Size = 6, .FillColor = Color.Red, .OutlineColor = Color.Red, .HLColor = Color.Blue, .Transparency = 255}
         Dim text As New DrawInfoText With {.ColourHL = Color.Blue}
         Using bmp As New Bitmap(100, 100), g As Graphics = Graphics.FromImage(bmp)
@@ -185,19 +188,12 @@ Public Class GraphicsTests
 
         info.Transparency = 0
         info.FillColor = Color.White
-        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(DrawInfoPoint))
-        Dim stream As New IO.MemoryStream
-        serializer.Serialize(stream, info)
-        stream.Position = 0
-        Assert.Equal(Color.White.ToArgb(), CType(serializer.Deserialize(stream), DrawInfoPoint).FillColor.ToArgb())
+        Assert.Equal(Color.White.ToArgb(), ModelTests.XmlCopy(info).FillColor.ToArgb())
     End Sub
 
     <Fact>
     Public Sub ANewScaleAndAKeptRatioPlacePointsAtOnce()
-        Dim t As New Template(0, 0, 0, 0)
-        t.SetScaleX(0, 100)
-        t.SetScaleY(0, 100)
-        t.SizeTemplate(200, 100)
+        Dim t As Template = Square(200)
         t.Scale = New Bounds With {.XLeft = 0, .XRight = 200, .YLow = 0, .YHigh = 100}
         Assert.Equal(200.0F, t.XToPixel(200), 1)
         t.Scale = New Bounds With {.XLeft = 0, .XRight = 100, .YLow = 0, .YHigh = 100}

@@ -67,11 +67,7 @@ Public Class ModelTests
         proj.RoomSurfaces.Add(New RoomSurface("floor", 70, New WallFinish With {.AbsSpectrum = Absorption(0.2F)}))
         proj.RoomSurfaces.RoomVolume = 210
 
-        Dim serializer As New XmlSerializer(GetType(Project))
-        Dim stream As New MemoryStream
-        serializer.Serialize(stream, proj)
-        stream.Position = 0
-        Dim copy As Project = CType(serializer.Deserialize(stream), Project)
+        Dim copy As Project = XmlCopy(proj)
 
         Assert.Equal(2, copy.SoundSources.Count)
         Assert.Equal(2, copy.SoundSources(1).SoundPathHandles(0))
@@ -82,6 +78,15 @@ Public Class ModelTests
         Assert.Equal(7.0F, copy.Room.Properties.Length)
         Assert.Equal(proj.RoomSurfaces.RT()(500).Level, copy.RoomSurfaces.RT()(500).Level)
     End Sub
+
+    ''' <summary>The object as XmlSerializer writes it to a file and reads it back.</summary>
+    Friend Shared Function XmlCopy(Of T)(ByVal obj As T) As T
+        Dim serializer As New XmlSerializer(GetType(T))
+        Dim stream As New MemoryStream
+        serializer.Serialize(stream, obj)
+        stream.Position = 0
+        Return CType(serializer.Deserialize(stream), T)
+    End Function
 
     Friend Shared Function Absorption(ByVal coefficient As Single) As CPBSpectrum
         Dim spec As New CPBSpectrum(SpecBandwidth.Octave, 63, 8000)

@@ -65,13 +65,9 @@ Public Class DrawableObjectText
         End Set
     End Property
     Public Sub Draw(ByVal T As Template, ByVal G As Graphics) Implements DrawableObject.Draw
-        ' IIf evaluates both branches, so a highlight brush is created on every call and disposed
-        ' after it. Only highlighted text uses it; otherwise the shared Info.Colour brush is used.
-        ' The text's top-left corner is placed at the point.
-        Dim HL As New SolidBrush(Info.ColourHL)
-        G.DrawString(pText, Info.Font.Font, IIf(pDrawMode.Type = DrawModeType.Highlighted, HL, Info.Colour), _
-            T.XToPixel(px), T.YToPixel(py))
-        HL.Dispose()
+        ' The text's top-left corner is placed at the point, in the highlight colour when
+        ' highlighted.
+        GraphicsFns.DrawText(T, G, Info, px, py, pText, pDrawMode)
     End Sub
     ''' <summary>
     ''' Labels report no range of their own.

@@ -82,7 +82,6 @@ Public Class WAVSource
 
             ' MaxQ buffers are primed so the first pulls are answered at once.
             For i = 0 To Settings.MaxQ - 1
-                If _eof Then Exit For
                 QueueNextBuffer()
             Next
 
@@ -167,7 +166,7 @@ Public Class WAVSource
             _reader = New WaveStreamReader(_fileName)
             _eof = False
             QueueNextBuffer()
-            If Not _eof Then QueueNextBuffer()
+            QueueNextBuffer()
 
             _finishedPlaying = False
 
@@ -236,6 +235,9 @@ Public Class WAVSource
         Dim newBytes As Long
         Dim s As Integer
         Dim chan As Integer
+
+        ' Nothing is read once the end of a file that does not loop has been reached.
+        If _eof Then Exit Sub
 
         ' Bytes for one buffer across all channels. For example, 1024 samples × 2 bytes × 2
         ' channels = 4096.

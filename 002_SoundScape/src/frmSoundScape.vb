@@ -115,8 +115,10 @@ Public Class frmSoundScape
         If (Not (_curProj Is Nothing)) AndAlso _curProj.Dirty Then
             Dim Ans As String = MessageBox.ShowBox("Save changes to current project before closing?", MessageBoxButtons.YesNoCancel)
             If Ans = "Cancel" Then Return False
-            If Ans = "Yes" Then SaveProject(False)
-            If Ans = "Yes" And _curProj.Dirty Then Return False
+            If Ans = "Yes" Then
+                SaveProject(False)
+                If _curProj.Dirty Then Return False
+            End If
         End If
         Return True
 
