@@ -331,7 +331,7 @@ End Enum
                     Rw = res
                     Exit Property
                 End If
-                val1(CInt((c - cmin) / BandStep())) = _levels(c).Level
+                val1((c - cmin) / BandStep()) = _levels(c).Level
                 ref((c - cmin) / BandStep()) = _data.RwRefVal(c).Level
             Next
 

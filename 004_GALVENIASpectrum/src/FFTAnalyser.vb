@@ -131,7 +131,7 @@ Public Class FFTAnalyser
         Dim temp(2 * n - 1) As Double
         Dim i As Integer
         Dim magsq As Double
-        Dim omega As Single = CSng((2 * PI / (n - 1)))
+        Dim omega As Single = CSng(2 * PI / (n - 1))
         Dim powerSpec(CInt((n / 2) - 1)) As Double
 
         'fill the array to be FFT'd
@@ -183,61 +183,61 @@ Public Class FFTAnalyser
 
         Dim temp As New CPBSpectrum(SpecBandwidth.ThirdOct, _freqLo, _freqHi)
         'some variables
-        Dim dummy As Integer
-        Dim dummySngArray() As Single = temp.Frequencies
-        Dim dummyLng As Integer
-        Dim dummyDbl2 As Single
+        Dim band As Integer
+        Dim centres() As Single = temp.Frequencies
+        Dim bin As Integer
+        Dim edgeLo As Single
         ' PowerSpec holds half the sample count, so this spacing is rate / samples. For example,
         ' 44100 Hz with 1024 samples gives 512 bins of about 43.07 Hz.
-        Dim slpDbl As Single = CSng(_rate / (2 * PowerSpec.Length))    '2*no. of samples in the FFT
-        Dim dummyAlt As Single
-        For dummy = 0 To dummySngArray.GetUpperBound(0)
+        Dim binWidth As Single = CSng(_rate / (2 * PowerSpec.Length))    '2*no. of samples in the FFT
+        Dim edgeHi As Single
+        For band = 0 To centres.GetUpperBound(0)
             'determine limits to add the power spectrum to
             'this amount can be determined or dubious or ok, but how the method by which it is determined
             'Does the averaging by using triangular averages
 
-            'dummySngArray(dummy) = middle of the band.
+            'centres(band) = middle of the band.
             'determine edges of each band
             'determine lower frequency
-            dummyDbl2 = dummySngArray(dummy) / 1.12246204830937
-            dummyAlt = dummySngArray(dummy) * 1.12246204830937
+            edgeLo = centres(band) / 1.12246204830937
+            edgeHi = centres(band) * 1.12246204830937
             ' Nearest bin to the lower edge, which is bin 21 in the example.
-            dummyLng = CInt(Int(dummyDbl2 / slpDbl + 0.5))
+            bin = CInt(Int(edgeLo / binWidth + 0.5))
             'set up the edges of the bands first based on the band lo and band hi.  no safeguards added for coincidental extreme working
             'this process defines the values for the beginning and end of thirdoctave bands
             'bandlo and band hi for each are to provide the 20% limits - but this is not right!
-            Dim dummyDbl As Single
+            Dim sum As Single
             Select Case AvType
                 Case SpecAveraging.LogAv, SpecAveraging.LogAdd
                     ' This is the part of the bin above the lower edge, 0.5 - (20.69 - 21) = 0.81
                     ' in the example.
-                    dummyDbl = CSng(PowerSpec(dummyLng) * (0.5 - (dummyDbl2 / slpDbl - CDbl(dummyLng))))  'probably makes this continuous?
+                    sum = CSng(PowerSpec(bin) * (0.5 - (edgeLo / binWidth - CDbl(bin))))  'probably makes this continuous?
                     'correct interpolation formula following (x2-x) * y1 + (x-x1) * y2 - does he use a triangular method? - This appears to have been derived (probably correct) but wrong.  should be x1 which is first number
                 Case SpecAveraging.LinAv, SpecAveraging.LinAdd
-                    If PowerSpec(dummyLng) <= 0 Then
-                        dummyDbl = -999
+                    If PowerSpec(bin) <= 0 Then
+                        sum = -999
                     Else
-                        dummyDbl = CSng(10 * Log10(PowerSpec(dummyLng)) * (0.5 - (dummyDbl2 / slpDbl - CDbl(dummyLng)))) 'the average level then
+                        sum = CSng(10 * Log10(PowerSpec(bin)) * (0.5 - (edgeLo / binWidth - CDbl(bin)))) 'the average level then
                     End If
             End Select
 
-            dummyLng += 1
+            bin += 1
             ' Adds bins lying wholly below the upper edge, bins 22 to 25 in the example. Every
             ' band touches at least two bins. The highest band's upper edge must fall within the
             ' bins held, or PowerSpec is indexed past its end.
-            Do While dummyLng + 0.5 < dummyAlt / slpDbl
+            Do While bin + 0.5 < edgeHi / binWidth
                 'this function basically averages over 1/3 octave levels
                 Select Case AvType
                     Case SpecAveraging.LogAv, SpecAveraging.LogAdd
-                        dummyDbl = CSng(dummyDbl + PowerSpec(dummyLng))
+                        sum = CSng(sum + PowerSpec(bin))
                     Case SpecAveraging.LinAv, SpecAveraging.LinAdd
-                        If PowerSpec(dummyLng) <= 0 Then
-                            dummyDbl = -999
+                        If PowerSpec(bin) <= 0 Then
+                            sum = -999
                         Else
-                            dummyDbl = CSng(dummyDbl + 10 * Log10(PowerSpec(dummyLng)))
+                            sum = CSng(sum + 10 * Log10(PowerSpec(bin)))
                         End If
                 End Select
-                dummyLng += 1
+                bin += 1
             Loop
 
             'form the frequency based on the mean spacing's i.e. arithmetic mean about the level
@@ -247,35 +247,35 @@ Public Class FFTAnalyser
                     ' This is the part of the last bin below the upper edge, 0.5 + (26.06 - 26) =
                     ' 0.56 in the example. LogAv then divides by band width in Hz to give a level
                     ' per Hz.
-                    dummyDbl = CSng(dummyDbl + PowerSpec(dummyLng) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
-                    If dummyDbl <= 0 Then
-                        temp.SetLevel(-999, dummySngArray(dummy))
+                    sum = CSng(sum + PowerSpec(bin) * (0.5 + (edgeHi / binWidth - CDbl(bin))))    'determine the power spectrum for the level to adjust down
+                    If sum <= 0 Then
+                        temp.SetLevel(-999, centres(band))
                     Else
-                        temp.SetLevel(CSng(10 * Log10(dummyDbl / (dummyAlt - dummyDbl2))), dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
+                        temp.SetLevel(CSng(10 * Log10(sum / (edgeHi - edgeLo))), centres(band))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
                 Case SpecAveraging.LogAdd
-                    dummyDbl = CSng(dummyDbl + PowerSpec(dummyLng) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
-                    If dummyDbl <= 0 Then
-                        temp.SetLevel(-999, dummySngArray(dummy))
+                    sum = CSng(sum + PowerSpec(bin) * (0.5 + (edgeHi / binWidth - CDbl(bin))))    'determine the power spectrum for the level to adjust down
+                    If sum <= 0 Then
+                        temp.SetLevel(-999, centres(band))
                     Else
-                        temp.SetLevel(CSng(10 * Log10(dummyDbl)), dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
+                        temp.SetLevel(CSng(10 * Log10(sum)), centres(band))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
                 Case SpecAveraging.LinAv
-                    dummyDbl = CSng(dummyDbl + 10 * Log10(PowerSpec(dummyLng)) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
-                    If dummyDbl <= 0 Then
-                        temp.SetLevel(-999, dummySngArray(dummy))
+                    sum = CSng(sum + 10 * Log10(PowerSpec(bin)) * (0.5 + (edgeHi / binWidth - CDbl(bin))))    'determine the power spectrum for the level to adjust down
+                    If sum <= 0 Then
+                        temp.SetLevel(-999, centres(band))
                     Else
-                        temp.SetLevel(dummyDbl / (dummyAlt - dummyDbl2), dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
+                        temp.SetLevel(sum / (edgeHi - edgeLo), centres(band))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
                 Case SpecAveraging.LinAdd
-                    dummyDbl = CSng(dummyDbl + 10 * Log10(PowerSpec(dummyLng)) * (0.5 + (dummyAlt / slpDbl - CDbl(dummyLng))))    'determine the power spectrum for the level to adjust down
-                    If dummyDbl <= 0 Then
-                        temp.SetLevel(-999, dummySngArray(dummy))
+                    sum = CSng(sum + 10 * Log10(PowerSpec(bin)) * (0.5 + (edgeHi / binWidth - CDbl(bin))))    'determine the power spectrum for the level to adjust down
+                    If sum <= 0 Then
+                        temp.SetLevel(-999, centres(band))
                     Else
-                        temp.SetLevel(dummyDbl, dummySngArray(dummy))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
+                        temp.SetLevel(sum, centres(band))  'set the 3rd octave level squared (each sample may be in 2 thirdoctave bands?)
                     End If
             End Select
-        Next dummy
+        Next band
         Return temp
     End Function
 End Class

@@ -78,8 +78,7 @@ Public Class SpecMath
         Dim Result As New CPBSpectrum(Spec.Bandwidth, Freqs(0), Freqs(nFreq))
         Dim Level As SpecValue
         Dim SourceLevels() As SpecValue = Spec.Levels
-        Dim Ubnd As Integer = nFreq
-        For n As Integer = 0 To Ubnd
+        For n As Integer = 0 To nFreq
             Level = New SpecValue
             Level.Status = SourceLevels(n).Status
             If Level.Status = SpecStatus.Status_OK Then
@@ -101,8 +100,7 @@ Public Class SpecMath
         Dim dB As Single
         ' Turns the factor into a level shift: 2 gives +3.01 dB and 0.5 gives -3.01 dB.
         If Not Underflow Then dB = 10 * Math.Log10(ScaleFactor)
-        Dim Ubnd As Integer = nFreq
-        For n As Integer = 0 To Ubnd
+        For n As Integer = 0 To nFreq
             Level = New SpecValue
             If Underflow Then
                 Level.Status = SpecStatus.Status_Error
@@ -126,8 +124,7 @@ Public Class SpecMath
         Dim Result As New CPBSpectrum(Spec.Bandwidth, Freqs(0), Freqs(nFreq))
         Dim Level As SpecValue
         Dim SourceLevels() As SpecValue = Spec.Levels
-        Dim Ubnd As Integer = nFreq
-        For n As Integer = 0 To Ubnd
+        For n As Integer = 0 To nFreq
             Level = New SpecValue
             Level.Status = SourceLevels(n).Status
             If Level.Status = SpecStatus.Status_OK Then
@@ -273,7 +270,6 @@ Public Class SpecMath
     ''' and nothing is averaged afterwards.
     ''' </summary>
     Private Shared Function DoMaxMin(ByVal Specs() As CPBSpectrum, ByVal IsMax As Boolean) As CPBSpectrum
-        Dim Fcmax As Integer
         Dim Res As CPBSpectrum = SpectrumBounds(Specs)
         If Not Res Is Nothing Then
             Dim Freqs() As Single = Res.Frequencies()
@@ -282,7 +278,6 @@ Public Class SpecMath
             Dim Val1 As SpecValue
             For c As Integer = 0 To nf
                 Levels(c) = New SpecValue()
-                Fcmax = 0
                 For s As Integer = 0 To Specs.Length() - 1
                     If Not (Levels(c).Status = SpecStatus.Status_Error) Then
                         'GET NEXT LEVEL
@@ -306,7 +301,6 @@ Public Class SpecMath
                                         'COMBINE GOOD VALUES
                                         Levels(c).Level = CombineMaxMin(Levels(c).Level, Val1.Level, IsMax)
                                 End Select
-                                Fcmax = Fcmax + 1
                         End Select
                     End If
                 Next
