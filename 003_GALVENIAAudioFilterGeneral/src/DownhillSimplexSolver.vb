@@ -19,8 +19,8 @@ Public Class DownhillSimplexSolver
     ''' </summary>
     Public Sub New(ByVal NParams As Integer, ByVal Fn As MinFunction, ByVal InitVals() As Double, ByVal InitDiffs() As Double, ByVal Tolerance As Double)
         Dim hidx, lidx, nhidx As Integer
-        Dim i, j, ipts, nsteps, iparam As Integer
-        Dim iter, iter_max As Integer
+        Dim i, j, ipts, nsteps, imove As Integer
+        Dim iter, imove_max As Integer
         Dim value(), centroidpt(), reflectpt(), extendpt(), [try] As Double
         Dim extendval As Double
         Dim prop As Double
@@ -40,12 +40,12 @@ Public Class DownhillSimplexSolver
         ReDim reflectpt(_nX)
         ReDim extendpt(_nX)
         iter = 0
-        iter_max = 100
+        imove_max = 100
         nsteps = 50
         Dim InitPt() As Double = DirectCast(InitVals.Clone, Double())
 
         Do Until iter = nsteps Or _gotResult
-            iparam = 0
+            imove = 0
 
             ' probe around initial point with random changes
             For i = 0 To _nX
@@ -63,8 +63,8 @@ Public Class DownhillSimplexSolver
             For j = 0 To _nParams
                 value(j) = Fn(pts(j))
             Next j
-            Do While iparam < iter_max
-                iparam = iparam + 1
+            Do While imove < imove_max
+                imove = imove + 1
 
                 ' find best, worst, and next worst values
                 LoHi(value, lidx, hidx, nhidx)
@@ -155,7 +155,7 @@ Public Class DownhillSimplexSolver
                     value(hidx) = [try]
                 End If 'try <= value(lidx)
 
-            Loop ' do..loop until iparam=iter_max
+            Loop ' do..loop until imove=imove_max
             ' done one iteration
             ' find lowest
             ipts = 0

@@ -10,8 +10,7 @@ Public Class FIRFilterFromTL
 
     Public Sub New(ByVal TLFreq() As Single, ByVal TLValue() As Single, ByVal SampleRate As Double)
         Dim coeff As FilterCoefficients
-        Dim tmpCoeffDen(0) As Double
-        Dim CoeffDen() As Double = tmpCoeffDen
+        Dim CoeffDen(0) As Double
 
         Dim nCoeff As Integer = TLFreq.Length
         If TLValue.Length <> nCoeff Then _

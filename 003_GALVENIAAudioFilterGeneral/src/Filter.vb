@@ -209,28 +209,28 @@ Public Class Filter
         Dim power As Double
         Dim Denr, Deni As Double
         Dim phase As Double
-        Dim Gg As Double
+        Dim Numr As Double
         Dim i, j As Integer
         Dim phaseAng As Double
 
         Dim nPoints As Integer = 400
-        Dim n4 As Integer = nPoints - 1
-        Dim rtnVal(n4) As Double
+        Dim lastPoint As Integer = nPoints - 1
+        Dim rtnVal(lastPoint) As Double
 
         j = 0
         phase = 0.0
-        For i = 0 To n4
-            Gg = _coeff.Num(0)
+        For i = 0 To lastPoint
+            Numr = _coeff.Num(0)
             Numi = 0.0
             Denr = 1.0
             Deni = 0.0
             ' i = 399 gives phaseAng = pi, the Nyquist frequency.
-            phaseAng = Math.PI * i / n4
+            phaseAng = Math.PI * i / lastPoint
             For j = 1 To _coeff.Num.Length - 1
                 phase = j * phaseAng
                 cosPhase = Math.Cos(phase)
                 sinPhase = Math.Sin(phase)
-                Gg += _coeff.Num(j) * cosPhase
+                Numr += _coeff.Num(j) * cosPhase
                 Numi += _coeff.Num(j) * sinPhase
             Next j
 
@@ -242,7 +242,7 @@ Public Class Filter
                 Deni += _coeff.Den(j) * sinPhase
             Next j
 
-            dNum = (Gg * Denr + Numi * Deni) ^ 2 + (Numi * Denr - Gg * Deni) ^ 2
+            dNum = (Numr * Denr + Numi * Deni) ^ 2 + (Numi * Denr - Numr * Deni) ^ 2
             dDen = (Denr ^ 2 + Deni ^ 2) ^ 2
             power = dNum / dDen
             rtnVal(i) = 10.0 * Math.Log10(power)

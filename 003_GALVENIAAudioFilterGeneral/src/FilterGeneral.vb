@@ -1,7 +1,6 @@
 Imports GALVENIA.Spectrum
 Imports GALVENIA.Audio
 Imports System.Math
-Imports Windale.Transform
 
 ''' <summary>
 ''' Fits numerator and feedback coefficients so the filter's TL matches a target spectrum, rejecting
@@ -86,7 +85,6 @@ Public Class IIRFilterFromTL
     Public Sub New(ByVal TLVals As CPBSpectrum, ByVal SampleRate As Double, ByVal FilterOrder As Integer)
 
         Dim Num() As Double, Den() As Double
-        Dim IIROnly_PGain() As Double
         Dim NCoeffs As Integer
         Dim Solver As DownhillSimplexSolver
         Dim i As Integer, LengthConstraint As Double
@@ -121,8 +119,6 @@ Public Class IIRFilterFromTL
 
         TakeCoefficients(Solver.MinPoint)
 
-        IIROnly_PGain = PowerGain()
-
     End Sub
 
     'The minimising point is stored in 2n-1 vector - an there is only 2n-2 coefficients so one is fixed at 1
@@ -154,7 +150,7 @@ Public Class IIRFilterFromTL
         'The TL is constrained by additional data with the TL set equal to the TL of the last
         'data point + 20db/decade
 
-        Dim NBand As Integer, Frequecies() As Single, ExtTL As CPBSpectrum
+        Dim NBand As Integer, Frequencies() As Single, ExtTL As CPBSpectrum
         Dim ExtFreq() As Single
         Dim TLLevels() As SpecValue
         Dim NData As Integer
@@ -164,7 +160,7 @@ Public Class IIRFilterFromTL
 
         'Store the number of bands
         NBand = TLVals.NBands
-        Frequecies = TLVals.Frequencies
+        Frequencies = TLVals.Frequencies
         TLLevels = TLVals.Levels
 
         'Count how many data points are specified
@@ -189,7 +185,7 @@ Public Class IIRFilterFromTL
         'Add in the values already set
         For j = 0 To LastIndex
             If TLLevels(j).Status = SpecStatus.Status_OK Then
-                ExtTL.SetLevel(TLLevels(j).Level, Frequecies(j))
+                ExtTL.SetLevel(TLLevels(j).Level, Frequencies(j))
             End If
         Next j
 
@@ -198,7 +194,7 @@ Public Class IIRFilterFromTL
             '20Log10(10F/F0 * A0/A1) = 20Log10(10F/F0) - 20Log10(A1/A0)]
 
             'Beyond the last set data point
-            NewTL = TLLevels(LastIndex).Level + 20 * Log10(ExtFreq(j) / Frequecies(LastIndex))
+            NewTL = TLLevels(LastIndex).Level + 20 * Log10(ExtFreq(j) / Frequencies(LastIndex))
             ' Continues from the last Status_OK band at 20 dB per decade. For example, 40 dB at 1000 Hz
             ' gives 40 + 20*Log10(4) ≈ 52 dB at 4000 Hz. Bands up to LastIndex that are not Status_OK
             ' are not set here.
@@ -259,11 +255,11 @@ Public Class IIRFilterFromTL
         'Uses bandcentred quadrature all-pass filter to estimate the power gain loss
 
         Dim c() As Double
-        Dim Tmp1, Tmp2, Cos1, Sin1, CosP, SinP As Double
+        Dim NumImag, Phase, Cos1, Sin1, CosP, SinP As Double
         Dim AveGain As Double
         Dim NumFreq, NFreq, LastFreq, i As Integer
         Dim CurrentFreq As Double
-        Dim CurrentGain As Double
+        Dim NumReal As Double
         Dim CurrentPhaseAngle As Double
 
         NFreq = 10
@@ -286,8 +282,8 @@ Public Class IIRFilterFromTL
         AveGain = 0
         For i = 0 To LastFreq
 
-            CurrentGain = B(0)
-            Tmp1 = 0
+            NumReal = B(0)
+            NumImag = 0
             CosP = 1
             SinP = 0
             Select Case BW
@@ -308,11 +304,11 @@ Public Class IIRFilterFromTL
                 'Determine the power gain
                 CurrentPhaseAngle = 2 * PI * CurrentFreq / _sampleRate
                 For j As Integer = 1 To _order - 1
-                    Tmp2 = j * CurrentPhaseAngle
-                    Cos1 = Cos(Tmp2)
-                    Sin1 = Sin(Tmp2)
-                    CurrentGain += B(j) * Cos1
-                    Tmp1 += B(j) * Sin1
+                    Phase = j * CurrentPhaseAngle
+                    Cos1 = Cos(Phase)
+                    Sin1 = Sin(Phase)
+                    NumReal += B(j) * Cos1
+                    NumImag += B(j) * Sin1
                     CosP += A(j - 1) * Cos1
                     SinP += A(j - 1) * Sin1
                 Next j
@@ -322,7 +318,7 @@ Public Class IIRFilterFromTL
                 ' The numerator of this expression equals |N|^2 * |D|^2, so dividing by |D|^4
                 ' leaves |N|^2 / |D|^2. That is the power gain of B over (1 + A) at this
                 ' frequency.
-                Gain = ((CurrentGain * CosP + Tmp1 * SinP) ^ 2 + (Tmp1 * CosP - CurrentGain * SinP) ^ 2) / ((CosP ^ 2 + SinP ^ 2) ^ 2)
+                Gain = ((NumReal * CosP + NumImag * SinP) ^ 2 + (NumImag * CosP - NumReal * SinP) ^ 2) / ((CosP ^ 2 + SinP ^ 2) ^ 2)
                 AveGain += Gain
             End If
 
@@ -413,7 +409,7 @@ Public Class IIRFilterFromTL
         Dim Num() As Double, Den() As Double, TempA() As Double
         Dim Diff As Double
         Dim CosW As Double, SinW As Double, CosWP As Double, SinWP As Double
-        Dim Cos1 As Double, Sin1 As Double, tempvar As Double
+        Dim Cos1 As Double, Sin1 As Double, Phase As Double
         Dim i As Integer, j As Integer
         Dim Gain As Double, CurrentWP As Double
         Dim CurrentLogMag As Double
@@ -456,9 +452,9 @@ Public Class IIRFilterFromTL
             CurrentWP = PI * i / (_nCoeffs - 1)
             For j = 1 To _order - 1
 
-                tempvar = j * CurrentWP
-                Cos1 = Cos(tempvar)
-                Sin1 = Sin(tempvar)
+                Phase = j * CurrentWP
+                Cos1 = Cos(Phase)
+                Sin1 = Sin(Phase)
 
                 CosW += Num(j) * Cos1
                 SinW += Num(j) * Sin1
@@ -662,7 +658,7 @@ Public Class OneZFilterForReverb
         'the required frequency to ensure the requirement is always met
         'and hence the achieved RT will be that requested
 
-        Dim NBand As Integer, Frequecies() As Single, ExtRT As CPBSpectrum
+        Dim NBand As Integer, Frequencies() As Single, ExtRT As CPBSpectrum
         Dim ExtFreq() As Single
         Dim RTLevels() As SpecValue
         Dim NData As Integer
@@ -672,7 +668,7 @@ Public Class OneZFilterForReverb
 
         'Store the number of bands
         NBand = RT.NBands
-        Frequecies = RT.Frequencies
+        Frequencies = RT.Frequencies
         RTLevels = RT.Levels
 
         'Count how many data points are specified
@@ -695,7 +691,7 @@ Public Class OneZFilterForReverb
         'Add in the values already set
         For j = 0 To LastIndex
             If RTLevels(j).Status = SpecStatus.Status_OK Then
-                ExtRT.SetLevel(RTLevels(j).Level, Frequecies(j))
+                ExtRT.SetLevel(RTLevels(j).Level, Frequencies(j))
             End If
         Next j
 

@@ -1,7 +1,6 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports Windale.Transform
 
 ''' <summary>
 ''' Fits a filter with one or two conjugate zero pairs over as many conjugate pole pairs. The target
@@ -57,40 +56,40 @@ Public Class PZFilterForReverb
         _sampleRate = SampleRate
 
         Dim nParams As Int32, i1 As Int32
-        Dim step0() As Double, maxParams() As Double
-        ReDim step0(-1), maxParams(-1)
+        Dim initPoint() As Double, initSteps() As Double
+        ReDim initPoint(-1), initSteps(-1)
         Select Case _nPoleZeros
             Case 1
                 ' Layout is gain in dB, zero radius, zero angle, pole radius, pole angle. All
                 ' radii start at zero.
                 nParams = 5
                 ' Initial point
-                step0 = New Double() {0, 0, Math.PI / 2, 0, Math.PI / 2}
+                initPoint = New Double() {0, 0, Math.PI / 2, 0, Math.PI / 2}
 
                 ' Initial steps / frequency error in polarised frame
-                maxParams = New Double() {2, 0.1, 0.1, 0.1, 0.1}
+                initSteps = New Double() {2, 0.1, 0.1, 0.1, 0.1}
             Case 2
                 ' Layout is gain in dB, then radius and angle for two zero pairs (indices 1-4) and
                 ' two pole pairs (indices 5-8).
                 nParams = 9
                 ' Initial point
-                step0 = New Double() {0, 0, Math.PI / 2, 0, Math.PI / 2, 0, Math.PI / 2, 0, Math.PI / 2}
+                initPoint = New Double() {0, 0, Math.PI / 2, 0, Math.PI / 2, 0, Math.PI / 2, 0, Math.PI / 2}
 
                 ' Initial steps
-                maxParams = New Double() {2, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1}
+                initSteps = New Double() {2, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1, 0.1}
         End Select
 
-        ' The simplex size is a tenth of LevelLo's level, e.g. 3 dB gives 0.3. The floor keeps it
+        ' The tolerance is a tenth of LevelLo's level, e.g. 3 dB gives 0.3. The floor keeps it
         ' at 0.1 or more.
-        Dim rad As Double = Me._tlRequired.LevelLo.Level / 10.0!
-        If rad < 0.1 Then
+        Dim tolerance As Double = Me._tlRequired.LevelLo.Level / 10.0!
+        If tolerance < 0.1 Then
             ' Can fall to zero if RT values are very low
-            rad = 0.1
+            tolerance = 0.1
         End If
 
         ' Notice use using min level over all of spectrum to specify simplex size
         ' Compromise, but should make sure algorithm serches all of spec to find solution
-        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, step0, maxParams, rad)
+        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, initPoint, initSteps, tolerance)
 
         Dim scaleGain As Double
         Dim num() As Double, den() As Double, params() As Double
@@ -170,7 +169,7 @@ Public Class PZFilterForReverb
         Dim nInputBands As Integer = RT.NBands
 
         Dim inputFreq() As Single = RT.Frequencies
-        Dim nFirstValid As Integer, nValid As Integer
+        Dim nLastValid As Integer, nValid As Integer
         Dim outputSpectrum As CPBSpectrum
 
         Dim lv As Single
@@ -184,7 +183,7 @@ Public Class PZFilterForReverb
                 nValid += 1
                 ' This is overwritten on every match, so after the loop it holds the index of the
                 ' highest band with Status Status_OK.
-                nFirstValid = i
+                nLastValid = i
             End If
         Next
         If nValid < 2 Then
@@ -195,16 +194,16 @@ Public Class PZFilterForReverb
         outputSpectrum = New CPBSpectrum(RT.Bandwidth, RT.Frequencies(0), CSng(SampleRate) / 2)
         f = outputSpectrum.Frequencies
 
-        For i = 0 To nFirstValid
+        For i = 0 To nLastValid
             If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
 
         'Last valid value below Nyquist
-        lv = tls(nFirstValid).Level
+        lv = tls(nLastValid).Level
         'Fill out the rest of the spectrum...
-        For j = nFirstValid + 1 To f.Length - 1
+        For j = nLastValid + 1 To f.Length - 1
             ' Each filled band has an RT 20% shorter than the one below, so once converted the
             ' higher bands get larger losses.
             lv = CSng(lv * 0.8)
@@ -297,7 +296,7 @@ Public Class PZFilterForReverb
             Select Case BW
                 Case SpecBandwidth.ThirdOct
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (6 * nBands))
-                Case SpecBandwidth.OCTAVE
+                Case SpecBandwidth.Octave
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (2 * nBands))
             End Select
             If f < _sampleRate / 2.0# Then
@@ -332,7 +331,7 @@ Public Class PZFilterForReverb
             Select Case BW
                 Case SpecBandwidth.ThirdOct
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (6 * nBands))
-                Case SpecBandwidth.OCTAVE
+                Case SpecBandwidth.Octave
                     f = CentreF * 2 ^ (CDbl(2 * i - nBands) / (2 * nBands))
             End Select
             If f < _sampleRate / 2.0# Then

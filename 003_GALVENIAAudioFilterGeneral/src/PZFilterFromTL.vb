@@ -1,7 +1,6 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports Windale.Transform
 
 ''' <summary>
 ''' Fits one or two conjugate pole pairs over as many conjugate zero pairs to a transmission-loss
@@ -18,7 +17,7 @@ Public Class PZFilterFromTL
     ''' Upper bound on every radius from ParamsConvert, poles and zeros alike, so poles stay
     ''' strictly inside the unit circle.
     ''' </summary>
-    Private _maxPoleRad As Double = CDbl(0.993)
+    Private _maxPoleRad As Double = 0.993
 
     Public Sub New(ByVal TLVals As CPBSpectrum, ByVal SampleRate As Double, ByVal NPoleZeros As Integer)
 
@@ -45,30 +44,29 @@ Public Class PZFilterFromTL
         _sampleRate = SampleRate
 
         Dim nParams As Int32, i As Int32
-        Dim minParams() As Double, stepsize As Double, minval As Double
-        Dim step0() As Double = New Double() {}, maxParams() As Double = New Double() {}
-        Dim pgain() As Double
+        Dim minParams() As Double, tolerance As Double, minval As Double
+        Dim initPoint() As Double = New Double() {}, initSteps() As Double = New Double() {}
 
         Select Case _nPoleZeros
             Case 1
                 nParams = 5
                 ' Initial point
-                step0 = New Double() {0, 0, -Math.Log(3.0#), 0, Math.Log(3.0#)}
+                initPoint = New Double() {0, 0, -Math.Log(3.0#), 0, Math.Log(3.0#)}
 
                 ' Initial steps / parameter range
-                maxParams = New Double() {10, 2, 2, 2, 2}
+                initSteps = New Double() {10, 2, 2, 2, 2}
             Case 2
                 nParams = 9
                 ' Initial point
-                step0 = New Double() {0, 0, -Math.Log(15.0#), 0, -Math.Log(7.0#), 0, -Math.Log(3.0#), 0, Math.Log(3.0#)}
+                initPoint = New Double() {0, 0, -Math.Log(15.0#), 0, -Math.Log(7.0#), 0, -Math.Log(3.0#), 0, Math.Log(3.0#)}
 
                 ' Initial steps
-                maxParams = New Double() {10, 2, 2, 2, 2, 2, 2, 2, 2}
+                initSteps = New Double() {10, 2, 2, 2, 2, 2, 2, 2, 2}
         End Select
 
-        stepsize = 1.0#
+        tolerance = 1.0#
 
-        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, step0, maxParams, stepsize)
+        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, initPoint, initSteps, tolerance)
 
         minParams = ds.MinPoint
         minval = ds.MinValue
@@ -76,7 +74,7 @@ Public Class PZFilterFromTL
         ' Eleven more runs from the same start point, twelve in all. A run replaces the best only
         ' when strictly lower, so ties keep the earliest.
         For i = 0 To 10
-            ds = New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, step0, maxParams, stepsize)
+            ds = New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, initPoint, initSteps, tolerance)
             If ds.MinValue < minval Then
                 minParams = ds.MinPoint
                 minval = ds.MinValue
@@ -144,8 +142,6 @@ Public Class PZFilterFromTL
 
         Me.Coefficients = fc
 
-        pgain = Me.PowerGain()
-
     End Sub
 
     ''' <summary>
@@ -157,7 +153,7 @@ Public Class PZFilterFromTL
         Dim nInputBands As Integer = TLVals.NBands
 
         Dim inputFreq() As Single = TLVals.Frequencies
-        Dim nFirstValid As Integer, nValid As Integer
+        Dim nLastValid As Integer, nValid As Integer
         Dim outputSpectrum As CPBSpectrum
 
         Dim lv As Single
@@ -169,7 +165,7 @@ Public Class PZFilterFromTL
         For i = 0 To nInputBands - 1
             If tls(i).Status = SpecStatus.Status_OK Then
                 nValid += 1
-                nFirstValid = i
+                nLastValid = i
             End If
         Next
         If nValid < 2 Then
@@ -180,16 +176,16 @@ Public Class PZFilterFromTL
         outputSpectrum = New CPBSpectrum(TLVals.Bandwidth, TLVals.Frequencies(0), CSng(SampleRate) / 2)
         f = outputSpectrum.Frequencies
 
-        For i = 0 To nFirstValid
+        For i = 0 To nLastValid
             If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
 
         'Fill out the rest of the spectrum...
-        For j = nFirstValid + 1 To f.Length - 1
+        For j = nLastValid + 1 To f.Length - 1
             ' Synthesise at 30 dB per decade from the last valid value
-            lv = CSng(tls(nFirstValid).Level + 30.0# * Math.Log10(f(j) / inputFreq(nFirstValid)))
+            lv = CSng(tls(nLastValid).Level + 30.0# * Math.Log10(f(j) / inputFreq(nLastValid)))
             outputSpectrum.SetLevel(lv, f(j))
         Next
 
@@ -206,21 +202,21 @@ Public Class PZFilterFromTL
         'Return difference in TL
         Dim s As Int32
         Dim diff As Double = 0.0
-        Dim fTLAtF() As Single = _tlRequired.Frequencies
-        Dim RParams() As Double, diffTL As Double
+        Dim freqs() As Single = _tlRequired.Frequencies
+        Dim RParams() As Double, filterTL As Double
 
         Dim tls() As SpecValue = _tlRequired.Levels
 
         RParams = ParamsConvert(Params)
-        For s = 0 To fTLAtF.Length - 1
+        For s = 0 To freqs.Length - 1
             If tls(s).Status = SpecStatus.Status_OK Then
-                diffTL = TLAtF(RParams, Params(0), fTLAtF(s))
-                diff += (tls(s).Level - diffTL) * (tls(s).Level - diffTL)
+                filterTL = TLAtF(RParams, Params(0), freqs(s))
+                diff += (tls(s).Level - filterTL) * (tls(s).Level - filterTL)
             End If
         Next
 
         ' Mean difference
-        Return diff / (fTLAtF.Length - 1)
+        Return diff / (freqs.Length - 1)
 
     End Function
 
@@ -233,7 +229,7 @@ Public Class PZFilterFromTL
 
         Dim res As Double
         Dim den As Double, DColinearTerm As Double
-        Dim w0 As Double = CDbl(2.0# * Math.PI * F / _sampleRate)
+        Dim w0 As Double = 2.0# * Math.PI * F / _sampleRate
 
         res = 1
 

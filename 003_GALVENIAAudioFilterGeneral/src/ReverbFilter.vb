@@ -1,7 +1,6 @@
 Option Explicit On
 Option Strict On
 Imports GALVENIA.Spectrum
-Imports Windale.Transform
 
 ''' <summary>
 ''' Fits an FIR filter to the loss per delay pass implied by reverberation times. The filter is one
@@ -74,54 +73,54 @@ Public Class ReverbFilter
 
         _sampleRate = SampleRate
         Dim nParams As Int32, i1 As Int32
-        Dim maxParams() As Double, step0() As Double
+        Dim initSteps() As Double, initPoint() As Double
         ' Some robustness for bad initialisation...
-        ReDim maxParams(-1)
-        step0 = InitialParameters
+        ReDim initSteps(-1)
+        initPoint = InitialParameters
 
         Select Case _nZeros
             Case 1
                 nParams = 4
                 ' Initial steps / frequency error in polarised frame
-                maxParams = New Double() {-2.0#, 0.1, 0.1, 0.1}
+                initSteps = New Double() {-2.0#, 0.1, 0.1, 0.1}
             Case 2
                 nParams = 6
                 ' Initial steps
-                maxParams = New Double() {-2.0#, 0.1, 0.1, 0.1, 0.1, 0.1}
+                initSteps = New Double() {-2.0#, 0.1, 0.1, 0.1, 0.1, 0.1}
         End Select
         ' A Nothing array fails here with a NullReferenceException.
-        If step0.Length <> nParams Then
+        If initPoint.Length <> nParams Then
             Throw New Exception("Incorrect number of initial parameters")
         End If
 
         ' Notice use using min level over all of spectrum to specify simplex size
         ' Compromise, but should make sure algorithm serches all of spec to find solution
-        Dim rad As Double = _tlRequired.LevelLo.Level / 10.0!
+        Dim tolerance As Double = _tlRequired.LevelLo.Level / 10.0!
         ' E.g. a level of 1.5 dB gives 0.15, which is raised to 0.2.
-        If rad < 0.2 Then
+        If tolerance < 0.2 Then
             ' Ensure sufficient convergence if RT gets small at some point
-            rad = 0.2
+            tolerance = 0.2
         End If
 
-        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, step0, maxParams, rad)
+        Dim ds As New DownhillSimplexSolver(nParams, AddressOf Me.TLDifference, initPoint, initSteps, tolerance)
 
-        Dim z() As Double, scaleGain As Double
-        Dim den() As Double, num() As Double, minParams() As Double
+        Dim den() As Double, scaleGain As Double
+        Dim zeroPoly() As Double, num() As Double, minParams() As Double
         Dim p0 As Double, p1 As Double, r02 As Double, r12 As Double
 
         minParams = ds.MinPoint
         scaleGain = Math.Pow(10.0#, minParams(0) / 20.0#)
-        ' den holds the zero-pair quadratic (3 taps, or 5 with two pairs). It is then convolved
-        ' with 1 + a z^-1, where a is the last parameter.
-        ReDim den(nParams - 2)
+        ' zeroPoly holds the zero pairs' polynomial (3 taps, or 5 with two pairs). It is then
+        ' convolved with 1 + a z^-1, where a is the last parameter.
+        ReDim zeroPoly(nParams - 2)
         Select Case _nZeros
             Case 1
                 p0 = minParams(1) * Math.Cos(minParams(2))
                 r02 = minParams(1) * minParams(1)
 
-                den(0) = 1.0#
-                den(1) = -2.0# * p0
-                den(2) = r02
+                zeroPoly(0) = 1.0#
+                zeroPoly(1) = -2.0# * p0
+                zeroPoly(2) = r02
 
             Case 2
                 p0 = minParams(1) * Math.Cos(minParams(2))
@@ -129,30 +128,30 @@ Public Class ReverbFilter
                 r02 = minParams(1) * minParams(1)
                 r12 = minParams(3) * minParams(3)
 
-                den(0) = 1.0#
-                den(1) = -2.0# * (p0 + p1)
-                den(2) = 4.0# * p0 * p1 + r02 + r12
-                den(3) = -2.0# * (p0 * r12 + p1 * r02)
-                den(4) = r02 * r12
+                zeroPoly(0) = 1.0#
+                zeroPoly(1) = -2.0# * (p0 + p1)
+                zeroPoly(2) = 4.0# * p0 * p1 + r02 + r12
+                zeroPoly(3) = -2.0# * (p0 * r12 + p1 * r02)
+                zeroPoly(4) = r02 * r12
 
         End Select
         ReDim num(nParams - 1)
         num(0) = 1.0#
         For i1 = 1 To nParams - 2
-            ' E.g. den {1, 0, 0.25} with a = 0.5 gives num {1, 0.5, 0.25, 0.125}.
-            num(i1) = den(i1) + den(i1 - 1) * minParams(nParams - 1)
+            ' E.g. zeroPoly {1, 0, 0.25} with a = 0.5 gives num {1, 0.5, 0.25, 0.125}.
+            num(i1) = zeroPoly(i1) + zeroPoly(i1 - 1) * minParams(nParams - 1)
         Next
-        num(nParams - 1) = den(nParams - 2) * minParams(nParams - 1)
+        num(nParams - 1) = zeroPoly(nParams - 2) * minParams(nParams - 1)
         For i1 = 0 To nParams - 1
             num(i1) *= scaleGain
         Next
 
         ' The zero polynomial becomes Num and {1} becomes Den, so the filter has no feedback.
-        ReDim z(0)
-        z(0) = 1
+        ReDim den(0)
+        den(0) = 1
         Dim fc As New FilterCoefficients
         fc.Num = num
-        fc.Den = z
+        fc.Den = den
 
         Me.Coefficients = fc
         ' Stored raw, in the same layout as InitialParameters.
@@ -165,7 +164,7 @@ Public Class ReverbFilter
         Dim nInputBands As Integer = RT.NBands
 
         Dim inputFreq() As Single = RT.Frequencies
-        Dim nFirstValid As Integer, nValid As Integer
+        Dim nLastValid As Integer, nValid As Integer
         Dim outputSpectrum As CPBSpectrum
 
         Dim i As Integer, j As Integer
@@ -177,7 +176,7 @@ Public Class ReverbFilter
         For i = 0 To nInputBands - 1
             If tls(i).Status = SpecStatus.Status_OK Then
                 nValid += 1
-                nFirstValid = i
+                nLastValid = i
             End If
         Next
         If nValid < 2 Then
@@ -189,16 +188,16 @@ Public Class ReverbFilter
         f = outputSpectrum.Frequencies
 
 
-        For i = 0 To nFirstValid
+        For i = 0 To nLastValid
             If tls(i).Status = SpecStatus.Status_OK Then
                 outputSpectrum.SetLevel(tls(i).Level, inputFreq(i))
             End If
         Next
 
         'Last valid value below Nyquist
-        lv = tls(nFirstValid).Level
+        lv = tls(nLastValid).Level
         'Fill out the rest of the spectrum...
-        For j = nFirstValid + 1 To f.Length - 1
+        For j = nLastValid + 1 To f.Length - 1
             ' Each filled band has an RT 20% shorter than the one below, e.g. 2, 1.6, 1.28, so
             ' higher bands get larger losses.
             lv = CSng(lv * 0.8)
@@ -288,7 +287,7 @@ Public Class ReverbFilter
     Private Function TLAtF(ByVal Params() As Double, ByVal F As Double) As Double
 
 
-        Dim w0 As Double = CDbl((2.0# * Math.PI * F) / _sampleRate)
+        Dim w0 As Double = (2.0# * Math.PI * F) / _sampleRate
         TLAtF = 1.0#
         Select Case _nZeros
             Case 1
