@@ -196,7 +196,6 @@ Public Class GraphBase
         ''' not finite.
         ''' </summary>
         Public Function SetTic(ByVal Lo As Single, ByVal Hi As Single) As Object
-            Dim Spacing As Single
             If AutoTic Then
                 Dim OrderOfMag As Single
                 Dim OrderOfMagLeftOver As Single
@@ -214,7 +213,6 @@ Public Class GraphBase
                 ' gives -20.
                 TicFirst = TicSpacing * Int(Lo / TicSpacing)
             End If
-            Spacing = TicSpacing
             Return Nothing
         End Function
 
@@ -433,7 +431,6 @@ Public Class GraphBase
         Dim Txt As String
         Dim Loc As PointF
         Dim V As Single = A.TicFirst + (A.TextFirst - 1) * A.TicSpacing
-        Dim cnt As Integer = 0
         Dim m As Single
 
         '                           & Get Scale of Axis
@@ -450,8 +447,6 @@ Public Class GraphBase
         '                           B Get Scale of Axis
 
         While V < A.Scale(T).Low
-            ' cnt counts the label positions skipped below the axis range.
-            cnt += 1
             V += A.TextSpacing * A.TicSpacing
         End While
         While V <= A.Scale(T).High
@@ -511,7 +506,6 @@ Public Class GraphBase
             End Select
             G.DrawString(Txt, FitFont.Font, A.TextBrush, Loc)
 
-            cnt += 1
             V += A.TextSpacing * A.TicSpacing
         End While
     End Sub

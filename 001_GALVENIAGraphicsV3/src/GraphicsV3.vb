@@ -63,7 +63,6 @@ Public Class GraphicsFns
 
         Dim t As Double
         Dim Alpha As Integer
-        Dim newcolor As Color
 
         t = Transparency
         If t < 0 Then t = 0
@@ -72,9 +71,7 @@ Public Class GraphicsFns
         Alpha = Int((1 - t) * 256)
         ' Transparency 0 gives 256, which is outside the 0..255 alpha range.
         If Alpha = 256 Then Alpha = 255
-        newcolor = Color.FromArgb(Alpha, Color.R, Color.G, Color.B)
-
-        Return newcolor
+        Return Color.FromArgb(Alpha, Color.R, Color.G, Color.B)
 
     End Function
 
@@ -104,7 +101,6 @@ Public Class GraphicsFns
             I.Shape.Draw(G, T.XToPixel(x), T.YToPixel(y), I.Size, MyPen, MyBrush)
             MyPen.Dispose()
             MyBrush.Dispose()
-        Else
         End If
 
     End Sub

@@ -112,7 +112,7 @@ Public Class Scaler
 	
 	Private Sub DoRescale(ByVal X, ByVal Y)
 		Dim DX, DY As Single
-		Dim Factor, Exp As Single
+		Dim XFactor, YFactor As Single
 		If pScaleMode = ScaleMode.Move Then
 			' If the point grabbed at x = 10 now lies under x = 12, then DX = 2. Shifting the
 			' bounds by -2 puts 10 back under the cursor, so XStart stays valid on the next move.
@@ -123,11 +123,11 @@ Public Class Scaler
 		ElseIf pScaleMode = ScaleMode.Scale Then
 			' A drag left widens the X span, and a drag down widens the Y span. A 300-pixel drag
 			' gives a factor of 2 at the default sensitivity.
-			Factor = Math.Exp((XStartPix - X) / pSensitivity)
-			Exp = Math.Exp((Y - YStartPix) / pSensitivity)
+			XFactor = Math.Exp((XStartPix - X) / pSensitivity)
+			YFactor = Math.Exp((Y - YStartPix) / pSensitivity)
 			' With MaintainRatio set, only Y is set here, so horizontal drag has no effect.
-			If Not pTem.MaintainRatio Then pTem.SetScaleX(XStart + (ScaStart.XLeft - XStart) * Factor, XStart + (ScaStart.XRight - XStart) * Factor)
-			pTem.SetScaleY(YStart + (ScaStart.YLow - YStart) * Exp, YStart + (ScaStart.YHigh - YStart) * Exp)
+			If Not pTem.MaintainRatio Then pTem.SetScaleX(XStart + (ScaStart.XLeft - XStart) * XFactor, XStart + (ScaStart.XRight - XStart) * XFactor)
+			pTem.SetScaleY(YStart + (ScaStart.YLow - YStart) * YFactor, YStart + (ScaStart.YHigh - YStart) * YFactor)
 		End If
 		RaiseEvent Rescaled()
 	End Sub

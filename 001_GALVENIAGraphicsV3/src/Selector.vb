@@ -30,9 +30,7 @@ Public Class Selector
 	
 	Private Sub Pic_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pPic.MouseDown
 		If Not pEnabled Then Exit Sub
-		Dim dObj As DrawableObject
 		Dim S As DrawableObjectSelectable
-		Dim DM As New DrawModeClass(DrawModeType.Normal)
 		Dim X, Y As Single
 		' -1 means no candidate yet, so distances must not be negative.
 		Dim MinDist As Double = -1
