@@ -73,21 +73,21 @@ Public Class LibrarySelectorCtrl
     '----------------------------------------------------------------------------------------------
     Private Sub frmSelectLibrary_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim margin As Single = 10
-        Dim lbx2, lbx3 As Single
+        Dim xList1Right, xItemsLeft As Single
 
         ' Size and position the items in the form
-        Dim lbx4 As Single = Me.Width - 20
-        ' With a width of 384, lbx4 is 364, lbx2 is 182 and lbx3 is 192, giving two lists of 172
-        ' pixels with a 10 pixel gap between them.
-        lbx2 = (lbx4 + margin) / 2 - 5
-        lbx3 = lbx2 + 10
+        Dim xList2Right As Single = Me.Width - 20
+        ' With a width of 384, xList2Right is 364, xList1Right is 182 and xItemsLeft is 192,
+        ' giving two lists of 172 pixels with a 10 pixel gap between them.
+        xList1Right = (xList2Right + margin) / 2 - 5
+        xItemsLeft = xList1Right + 10
 
         lblSection.Left = margin
         lstSections.Left = margin
-        lstSections.Width = lbx2 - margin
-        lblItems.Left = lbx3
-        lstItems.Left = lbx3
-        lstItems.Width = lbx4 - lbx3
+        lstSections.Width = xList1Right - margin
+        lblItems.Left = xItemsLeft
+        lstItems.Left = xItemsLeft
+        lstItems.Width = xList2Right - xItemsLeft
 
     End Sub
 

@@ -39,11 +39,11 @@ Public Class SoundPathsCtrl
         _mnu.MenuItems.Add(New MenuItem("Add Sound Path", AddressOf AddPath))
         ' Each child is wired the same way here and in AddPath; the two must stay in step.
         For i As Integer = 0 To _paths.Count - 1
-            Dim tmp As New SoundPathCtrl(_paths(i), AddressOf PathDeleted)
-            tmp.LocationChangedDelegate = AddressOf PathLocChanged
-            tmp.NewConnectionDelegate = AddressOf NewConnectionFromPath
-            tmp.ResetRoomLevelDelegate = AddressOf ResetRoomLevelHandler
-            panPaths.Controls.Add(tmp)
+            Dim PathCtrl As New SoundPathCtrl(_paths(i), AddressOf PathDeleted)
+            PathCtrl.LocationChangedDelegate = AddressOf PathLocChanged
+            PathCtrl.NewConnectionDelegate = AddressOf NewConnectionFromPath
+            PathCtrl.ResetRoomLevelDelegate = AddressOf ResetRoomLevelHandler
+            panPaths.Controls.Add(PathCtrl)
         Next i
         PositionControls()
     End Sub
@@ -122,11 +122,11 @@ Public Class SoundPathsCtrl
         If frm.DialogResult = DialogResult.OK Then
             _paths.Add(frm.Path)
             ' The new control wraps the last item of _paths, which is the one just added.
-            Dim tmp As New SoundPathCtrl(_paths(_paths.Count - 1), AddressOf PathDeleted)
-            tmp.LocationChangedDelegate = AddressOf PathLocChanged
-            tmp.NewConnectionDelegate = AddressOf NewConnectionFromPath
-            tmp.ResetRoomLevelDelegate = AddressOf ResetRoomLevelHandler
-            panPaths.Controls.Add(tmp)
+            Dim PathCtrl As New SoundPathCtrl(_paths(_paths.Count - 1), AddressOf PathDeleted)
+            PathCtrl.LocationChangedDelegate = AddressOf PathLocChanged
+            PathCtrl.NewConnectionDelegate = AddressOf NewConnectionFromPath
+            PathCtrl.ResetRoomLevelDelegate = AddressOf ResetRoomLevelHandler
+            panPaths.Controls.Add(PathCtrl)
         End If
         frm.Dispose()
         PositionControls()

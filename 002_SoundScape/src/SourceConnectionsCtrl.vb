@@ -112,11 +112,11 @@ Public Class SourceConnectionsCtrl
             ReDim _SSLines(n)(_SS(n).SourceControls.Count - 1)
         Next
         ReDim _SPNConns(_SP.PathControls.Count - 1)
-        Dim THS As SoundPathCtrl
+        Dim SPC As SoundPathCtrl
         Dim PathHandleNums(_SP.PathControls.Count - 1) As Integer
         For n1 As Integer = 0 To _SP.PathControls.Count - 1
-            THS = CType(_SP.PathControls(n1), SoundPathCtrl)
-            PathHandleNums(n1) = THS.Path.Handle
+            SPC = CType(_SP.PathControls(n1), SoundPathCtrl)
+            PathHandleNums(n1) = SPC.Path.Handle
         Next
 
         Dim SSC As SoundSourceCtrl
@@ -146,7 +146,7 @@ Public Class SourceConnectionsCtrl
         ' highlighted one.
         CreateGraphics.Clear(BackColor)
         Dim PathCon() As Integer
-        Dim THS As SoundPathCtrl
+        Dim SPC As SoundPathCtrl
         Dim SSC As SoundSourceCtrl
         Dim NConns(_SPNConns.Length - 1) As Integer
         Dim Y1, SSY1, SSY2, PY, SSY1A As Single
@@ -165,12 +165,12 @@ Public Class SourceConnectionsCtrl
                     ' paths, they leave at 10 and 30.
                     Y1 = CSng(SSC.Top + SSC.Height * (CSng(n3) + 0.5) / CSng(PathCon.Length))
                     Y1 += SSY1A
-                    THS = CType(_SP.PathControls(PathCon(n3)), SoundPathCtrl)
+                    SPC = CType(_SP.PathControls(PathCon(n3)), SoundPathCtrl)
                     NConns(PathCon(n3)) += 1
                     ' The i-th of N lines reaching a path lands at (i - 0.5) / N of its height.
                     ' With height 30 and three lines, they land at 5, 15 and 25. Arrival order
                     ' fixes the slot.
-                    PY = CSng(THS.Top + THS.Height * (CSng(NConns(PathCon(n3))) - 0.5) / CSng(_SPNConns(PathCon(n3))))
+                    PY = CSng(SPC.Top + SPC.Height * (CSng(NConns(PathCon(n3))) - 0.5) / CSng(_SPNConns(PathCon(n3))))
                     PY += _SP.Top + _SP.panPaths.Top
                     DrawLine(Y1, PY, SSY1, SSY2, PYMin, PYMax, _SSLines(n1)(n2)(n3))
                 Next
@@ -340,11 +340,11 @@ Public Class LinePoints
     ''' </summary>
     Default Public ReadOnly Property Point(ByVal Index As Integer) As PointF
         Get
-            Dim THSP As New PointF
-            If Index < 0 Or Index >= _points.Count Then Return THSP
-            Dim THS As Object = _points.Item(Index)
-            If THS Is Nothing Then Return THSP
-            Return CType(THS, PointF)
+            Dim NoPoint As New PointF
+            If Index < 0 Or Index >= _points.Count Then Return NoPoint
+            Dim Pt As Object = _points.Item(Index)
+            If Pt Is Nothing Then Return NoPoint
+            Return CType(Pt, PointF)
         End Get
     End Property
 

@@ -425,15 +425,13 @@ Public Class ReceiverAndQueue
     End Sub
 
     Public Function Dequeue() As Single()()
-        Dim obj As Object
 
         ' Nothing is returned until MaxQ buffers have been queued once.
         If Not _released Then Return Nothing
 
         If _bufferQ.Count = 0 Then Return Nothing
 
-        obj = _bufferQ.Dequeue
-        Dim buffer As Single()() = CType(obj, Single()())
+        Dim buffer As Single()() = CType(_bufferQ.Dequeue, Single()())
 
         Dim chan As Integer
         Dim s As Integer

@@ -43,14 +43,14 @@ Public Class frmEditLibrary
         ' Fills the lists with the current groups
         ' and items in the groups
 
-        Dim pd As LibraryGroup
+        Dim Group As LibraryGroup
         Dim i As Integer
 
         lstSections.Items.Clear()
 
         ' Fill the sections list
-        For Each pd In _lib.Groups
-            lstSections.Items.Add(pd.Name)
+        For Each Group In _lib.Groups
+            lstSections.Items.Add(Group.Name)
         Next
 
         ' If there is a "current" selected section, then highligh it,
@@ -79,8 +79,8 @@ Public Class frmEditLibrary
     Private Sub lstSections_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstSections.SelectedIndexChanged
         ' Updates when a new section is selected
 
-        Dim pd As LibraryGroup
-        Dim poi As LibraryItem
+        Dim Group As LibraryGroup
+        Dim Item As LibraryItem
 
         ' Clearing the sections list leaves none selected; the remembered name is kept for
         ' RefreshLists to select again.
@@ -91,11 +91,11 @@ Public Class frmEditLibrary
         lstItems.Items.Clear()
 
         ' Find the group
-        pd = _lib(Me._currentGroupName)
+        Group = _lib(Me._currentGroupName)
 
         ' Fill the items list
-        For Each poi In pd.Items
-            lstItems.Items.Add(poi.DisplayName)
+        For Each Item In Group.Items
+            lstItems.Items.Add(Item.DisplayName)
         Next
 
         ' If we have items, then show the first one
@@ -167,10 +167,10 @@ Public Class frmEditLibrary
                 frmAdd.ShowDialog()
 
                 If frmAdd.DialogResult = DialogResult.OK Then
-                    Dim pd As New SourceFile
+                    Dim NewItem As New SourceFile
                     Dim poAudioFile As System.IO.FileInfo
 
-                    pd.DisplayName = frmAdd.txtDisplayName.Text
+                    NewItem.DisplayName = frmAdd.txtDisplayName.Text
                     poAudioFile = New System.IO.FileInfo(frmAdd.txtAudioFile.Text)
                     If Not poAudioFile.Exists Then
                         MessageBox.ShowBox("File " & frmAdd.txtAudioFile.Text & " does not exist", _
@@ -182,23 +182,23 @@ Public Class frmEditLibrary
 
                     ' If it's the "Audio Files" folder, then don't display the path
                     If poAudioFile.DirectoryName & "\" = Settings.DefaultAudioFilesFolder() Then
-                        pd.Folder = ""
+                        NewItem.Folder = ""
                     Else
-                        pd.Folder = poAudioFile.DirectoryName & "\"
+                        NewItem.Folder = poAudioFile.DirectoryName & "\"
                     End If
-                    pd.FileName = poAudioFile.Name
+                    NewItem.FileName = poAudioFile.Name
 
 
                     ' IIf returns Object, so the result needs CType.
-                    pd.SoundClass = CType(IIf(frmAdd.radBackground.Checked, _
+                    NewItem.SoundClass = CType(IIf(frmAdd.radBackground.Checked, _
                      SoundClass.Background, SoundClass.Foreground), SoundClass)
-                    pd.Leq = frmAdd.Leq
-                    pd.LMax = frmAdd.Lmax
-                    pd.Lmin = frmAdd.Lmin
+                    NewItem.Leq = frmAdd.Leq
+                    NewItem.LMax = frmAdd.Lmax
+                    NewItem.Lmin = frmAdd.Lmin
 
                     ' The section is known to be selected, because the empty case returned
                     ' earlier.
-                    _lib.AddItem(CType(lstSections.SelectedItem, String), pd)
+                    _lib.AddItem(CType(lstSections.SelectedItem, String), NewItem)
 
                     RefreshLists()
                 End If
@@ -211,10 +211,10 @@ Public Class frmEditLibrary
                 Dim frmAdd As New frmAddPartition
                 frmAdd.ShowDialog()
                 If frmAdd.DialogResult = DialogResult.OK Then
-                    Dim pd As New PartitionType
-                    pd.DisplayName = frmAdd.txtName.Text
-                    pd.TLSpec = frmAdd.SpecControl.Spectrum
-                    _lib.AddItem(CType(lstSections.SelectedItem, String), pd)
+                    Dim NewItem As New PartitionType
+                    NewItem.DisplayName = frmAdd.txtName.Text
+                    NewItem.TLSpec = frmAdd.SpecControl.Spectrum
+                    _lib.AddItem(CType(lstSections.SelectedItem, String), NewItem)
                     RefreshLists()
                 End If
                 frmAdd.Dispose()
@@ -226,10 +226,10 @@ Public Class frmEditLibrary
                 frmAdd.SetAsWallFinish()
                 frmAdd.ShowDialog()
                 If frmAdd.DialogResult = DialogResult.OK Then
-                    Dim pd As New WallFinish
-                    pd.DisplayName = frmAdd.txtName.Text
-                    pd.AbsSpectrum = frmAdd.SpecControl.Spectrum
-                    _lib.AddItem(CType(lstSections.SelectedItem, String), pd)
+                    Dim NewItem As New WallFinish
+                    NewItem.DisplayName = frmAdd.txtName.Text
+                    NewItem.AbsSpectrum = frmAdd.SpecControl.Spectrum
+                    _lib.AddItem(CType(lstSections.SelectedItem, String), NewItem)
                     RefreshLists()
                 End If
                 frmAdd.Dispose()
@@ -301,7 +301,7 @@ Public Class frmEditLibrary
     Private Sub frmEditLibrary_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Arranges controls on form
 
-        Dim fTemp As Single
+        Dim fLeftListRight As Single
         Dim sngLeft As Single, sngRight As Single ' Margins
         Dim fCenter As Single
 
@@ -316,11 +316,11 @@ Public Class frmEditLibrary
         fCenter = (sngRight + sngLeft) / 2
         ' With a 10 to 364 span, fCenter is 187. Each list is then 172 wide, at left 10 and left
         ' 192, with a 10 px gap between them.
-        fTemp = fCenter - 5
+        fLeftListRight = fCenter - 5
 
         lblSection.Left = CInt(sngLeft)
         lstSections.Left = CInt(sngLeft)
-        lstSections.Width = CInt(fTemp - sngLeft)
+        lstSections.Width = CInt(fLeftListRight - sngLeft)
 
         lblItems.Left = CInt(fCenter + 5)
         lstItems.Left = CInt(fCenter + 5)

@@ -312,8 +312,8 @@ Public Class frmSoundScape
         ' Example: a panel 1008 wide with a display 200 wide gives W = 768, so sources, partitions
         ' and walls are 256 wide, inputs start at 276 and outputs at 660 (each 128 wide), and the
         ' display sits at 788.
-        Dim W4 As Single = panProject.Controls(4).Width
-        Dim W As Single = (panProject.Width - W4 - 40)
+        Dim WDisplay As Single = panProject.Controls(4).Width
+        Dim W As Single = (panProject.Width - WDisplay - 40)
         With panProject.Controls(0)   'Raw sources
             .Left = 20
             .Top = 1
