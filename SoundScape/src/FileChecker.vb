@@ -52,7 +52,7 @@ Public Class FileChecker
 
         End Sub
 
-        Public Sub Accululate(ByVal Energy As Single)
+        Public Sub Accumulate(ByVal Energy As Single)
 
             _total += Energy
 
@@ -140,7 +140,7 @@ Public Class FileChecker
 
         End Sub
 
-        Public Sub Accululate(ByVal Spec As GALVENIA.Spectrum.CPBSpectrum)
+        Public Sub Accumulate(ByVal Spec As GALVENIA.Spectrum.CPBSpectrum)
 
             If _nValues = 0 Then
                 _total = Spec.Clone
@@ -202,12 +202,12 @@ Public Class FileChecker
 
             _bitsPerSample = _reader.BitsPerSample
 
-            Dim t As Boolean = False
+            Dim allowed As Boolean = False
             For n As Integer = 0 To _bitsAllowed.Length - 1
-                If _bitsPerSample = _bitsAllowed(n) Then t = True
+                If _bitsPerSample = _bitsAllowed(n) Then allowed = True
             Next n
 
-            If Not t Then
+            If Not allowed Then
                 _error = "WAV file is " & Str(_bitsPerSample) & " bits, which is not an allowed value"
                 _reader.Dispose()
                 Return False
@@ -253,10 +253,10 @@ Public Class FileChecker
     Private Sub ReadLevels()
 
         ' Each channel gets its own filter so its state carries across buffers separately.
-        Dim l() As Filter = New A_Filter(_channels - 1) {}
+        Dim aFilters() As Filter = New A_Filter(_channels - 1) {}
         Dim n As Integer
 
-        For n = 0 To _channels - 1 : l(n) = New A_Filter : Next n
+        For n = 0 To _channels - 1 : aFilters(n) = New A_Filter : Next n
 
         _linAcc = New LevelAccumulator(_rate, _bufferSize, _timeConst)
         _aAcc = New LevelAccumulator(_rate, _bufferSize, _timeConst)
@@ -270,7 +270,7 @@ Public Class FileChecker
 
         Dim samples() As Byte = New Byte(bufferLen - 1) {}
 
-        Dim valuesRead, samplesRead As Long
+        Dim bytesRead, samplesRead As Long
         Dim values()() As Double = New Double(_channels - 1)() {}
 
         For n = 0 To _channels - 1 : values(n) = New Double(_bufferSize - 1) {} : Next n
@@ -290,11 +290,11 @@ Public Class FileChecker
 
         For i = 0 To buffers - 1
 
-            valuesRead = _reader.Read(samples, bufferLen)
+            bytesRead = _reader.Read(samples, bufferLen)
             ' The number of whole frames actually read, which may be fewer than _bufferSize.
-            samplesRead = valuesRead / ((_bitsPerSample / 8) * _channels)
+            samplesRead = bytesRead / ((_bitsPerSample / 8) * _channels)
 
-            If valuesRead > 0 Then
+            If bytesRead > 0 Then
 
                 Dim sample As Long = 0
                 Dim byteLen As Short = _bitsPerSample / 8
@@ -332,16 +332,16 @@ Public Class FileChecker
                 Next k
 
                 ' The per-channel spectra are combined into one spectrum per buffer.
-                _sAcc.Accululate(GALVENIA.Spectrum.SpecMath.LogAverage(s))
-                _linAcc.Accululate(Energy(values, samplesRead))
+                _sAcc.Accumulate(GALVENIA.Spectrum.SpecMath.LogAverage(s))
+                _linAcc.Accumulate(Energy(values, samplesRead))
 
-                Dim l_vals(_channels - 1)() As Double
+                Dim aValues(_channels - 1)() As Double
 
                 For k = 0 To _channels - 1
-                    l_vals(k) = l(k).DoFilter(values(k))
+                    aValues(k) = aFilters(k).DoFilter(values(k))
                 Next k
 
-                _aAcc.Accululate(Energy(l_vals, samplesRead))
+                _aAcc.Accumulate(Energy(aValues, samplesRead))
 
             End If
 
