@@ -1,6 +1,5 @@
 Imports VB = Microsoft.VisualBasic
 Imports System.Drawing.Drawing2D
-Imports GALVENIA.AudioLib
 Imports GALVENIA.Spectrum
 #Region " Main Form "
 ''' <summary>

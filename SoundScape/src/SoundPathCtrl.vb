@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports MessageBoxExLib
 Imports System.Math
 
 ''' <summary>

@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports GALVENIA.Audio
 Imports GALVENIA.Spectrum
-Imports GALVENIA.Classes
 
 <Serializable()> Public Class SoundSource
 

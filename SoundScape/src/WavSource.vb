@@ -1,5 +1,4 @@
 Imports WaveStreamVB
-Imports MessageBoxExLib
 Imports GALVENIA.Audio.FilterGeneral
 
 ''' <summary>
