@@ -25,11 +25,8 @@ Public Class DelayLine
                    Rate As Double, NFilterZeros As Integer)
 
         Dim delayFilt As ReverbFilter3
-        Dim t2, t1 As Double
 
-        t1 = DateAndTime.Timer
         delayFilt = New ReverbFilter3(RT, DelaySamples, Rate, NFilterZeros)
-        t2 = DateAndTime.Timer - t1
 
         _filCoeff = delayFilt.Coefficients
         _filterParameters = delayFilt.FilterParameters
@@ -47,13 +44,10 @@ Public Class DelayLine
                InitialFilterParameters() As Double)
 
         Dim delayFilt As ReverbFilter
-        Dim t2, t1 As Double
 
-        t1 = DateAndTime.Timer
         delayFilt = New ReverbFilter(RT, DelaySamples, Rate, _
                 NFilterZeros, _
                 InitialFilterParameters)
-        t2 = DateAndTime.Timer - t1
 
         _filCoeff = delayFilt.Coefficients
         _filterParameters = delayFilt.FilterParameters
