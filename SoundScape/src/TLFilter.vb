@@ -19,8 +19,8 @@ Public Class TLFilter
     Dim _tlValue() As Single
     Dim _tlSpec As CPBSpectrum
     Dim _fil() As Filter
-    Dim _defChannels As Integer = 2
-    Dim _defRate As Integer = 44100
+    Dim _defChannels As Integer = Settings.StdChannels
+    Dim _defRate As Integer = Settings.StdRate
 
     Public Sub New(ByVal TLFreq() As Single, ByVal TLValue() As Single)
 
