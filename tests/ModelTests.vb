@@ -196,6 +196,7 @@ Public Class ModelTests
             Assert.InRange(s.Average(), 432, 528)
         Next
         Assert.Empty(sets(0).Intersect(sets(1)))
+        Assert.NotNull(Primes.AveragingClosestTo(459.6, 25))
         Assert.Null(Primes.AveragingClosestTo(5, 25))
     End Sub
 End Class
